@@ -67,7 +67,7 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='DBPas
         End Try
 
     End Sub
-    Public Function MostrarBASCONF(ByRef CodBas_F As String) As DataTable
+    Public Function MostrarBASCONF(Optional ByRef CodBas_F As String = "") As DataTable
 
         Dim sqlSoloUna As String = ""
 

@@ -32,7 +32,7 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='DBSer
         End Try
     End Sub
 
-    Function MostrarDatosBD(ByRef CodBas_F As String) As DataTable
+    Function MostrarDatosBD(Optional ByRef CodBas_F As String = "") As DataTable
         ' ************************************************************
         ' Función para Mostrar los datos solicitado por la Tabla BASBD
         ' Requiere:

@@ -29,6 +29,7 @@ Module Conex
     Public Estacion As String = Trim(Mid(My.Computer.Name, 1, 10))
     Public Txt_Conex As String
     Public BotonPres As String
+    Public MENSERROR As String
 
     ''' <summary>
     ''' Each call replaces the shared cnn. The Object result is True or False, and several callers

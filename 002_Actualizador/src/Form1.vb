@@ -330,7 +330,7 @@ Public Class Form1
             DirLoc = ""
 
             For Each foundDir As String In My.Computer.FileSystem.GetDirectories(Ruta_APP, FileIO.SearchOption.SearchTopLevelOnly, "*" & Apps & "_V_*")
-                DirLoc = Mid(foundDir, 8, Len(foundDir))
+                DirLoc = Path.GetFileName(foundDir)
             Next
 
             Return ""

@@ -10,10 +10,10 @@ Module Encriptacion
 
     Public Function Encriptar(ByVal Input As String) As String
 
-        Dim Key As Byte() = Convert.FromBase64String("<TRIPLEDES_KEY_BASE64>")
+        Dim Key As Byte() = Convert.FromBase64String("cwzrVhTE1ds/D/aHKX1SEf/GIqwQbux5")
         ' TripleDES needs an 8-byte IV and a 16- or 24-byte key, so these literals must produce
         ' those lengths.
-        Dim IV As Byte() = Encoding.ASCII.GetBytes("<TRIPLEDES_IV>")
+        Dim IV As Byte() = Encoding.ASCII.GetBytes("nyOMZP6V")
         Dim Buffer As Byte() = Encoding.UTF8.GetBytes(Input)
         Dim Tripledes As New TripleDESCryptoServiceProvider()
         Tripledes.Key = Key
@@ -26,8 +26,8 @@ Module Encriptacion
 
         Try
 
-            Dim IV As Byte() = Encoding.ASCII.GetBytes("<TRIPLEDES_IV>")
-            Dim Key As Byte() = Convert.FromBase64String("<TRIPLEDES_KEY_BASE64>")
+            Dim IV As Byte() = Encoding.ASCII.GetBytes("nyOMZP6V")
+            Dim Key As Byte() = Convert.FromBase64String("cwzrVhTE1ds/D/aHKX1SEf/GIqwQbux5")
             Dim Buffer As Byte() = Convert.FromBase64String(Input)
             Dim Tripledes As New TripleDESCryptoServiceProvider()
             Tripledes.Key = Key

@@ -118,6 +118,16 @@ Module Email_Installer
 
     End Function
 
+    ''' <summary>
+    ''' This station's IPv4 address, or "" when it has none.
+    ''' </summary>
+    Function MiIp() As String
+        For Each Direccion As IPAddress In Dns.GetHostAddresses(Dns.GetHostName())
+            If Direccion.AddressFamily = Sockets.AddressFamily.InterNetwork Then Return Direccion.ToString()
+        Next
+        Return ""
+    End Function
+
     Sub MostrarConfEmail()
 
         Try
