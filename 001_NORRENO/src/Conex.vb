@@ -541,6 +541,57 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='IdVer
 
     End Sub
 
+    ''' <summary>
+    ''' Creates database NORRENO and every table the program and the service use. Each call only
+    ''' adds what is missing, so it is safe to repeat.
+    ''' </summary>
+    Public Sub CrearTablas()
+        CrearBaseDatos()
+        CrearTablaInstalaciones()
+        CrearTablaConfig()
+        CrearTablaFTP()
+        CrearTablaBasesDatosBack()
+        CrearTablaTareasPendientes()
+        CrearTablaEmail()
+    End Sub
+
+    ''' <summary>
+    ''' BASEMAIL holds the one row (IDEmail=1) of mail settings that Email_Installer.MostrarConfEmail
+    ''' reads.
+    ''' </summary>
+    Public Sub CrearTablaEmail()
+
+        Conexion1()
+
+        Dim SQL As String = "USE NORRENO
+                 IF OBJECT_ID (N'dbo.BASEMAIL', N'U') IS NULL
+                 CREATE TABLE BASEMAIL(
+                 IDEmail     INT PRIMARY KEY NOT NULL,
+                 IMailHost   VARCHAR(100),
+                 IMailPort   VARCHAR(10),
+                 IMailUser   VARCHAR(100),
+                 IMailPwd    VARCHAR(200),
+                 IMailSender VARCHAR(100),
+                 IMailBody   VARCHAR(MAX),
+                 IMailDest1  VARCHAR(100),
+                 IMailDest2  VARCHAR(100),
+                 IMailDest3  VARCHAR(100),
+                 TipoEmail   VARCHAR(1))"
+
+        Dim cmd As SqlCommand = New SqlCommand(SQL, cnn)
+
+        Try
+            cmd.ExecuteNonQuery()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Error al Crear Tabla BASEMAIL", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If cnn.State = ConnectionState.Open Then
+                cnn.Close()
+            End If
+        End Try
+
+    End Sub
+
     Public Function NombreServSQL() As String
 
         Try
