@@ -9,6 +9,11 @@ Public Class Dialogos
     Implements IDisposable
 
     Public ReadOnly Mensajes As New List(Of String)
+    ''' <summary>
+    ''' Called once for any other modal form, to press its buttons.
+    ''' </summary>
+    Public AlMostrar As Action(Of Form)
+    Private ReadOnly Vistos As New List(Of Form)
     Private WithEvents Reloj As New Timer With {.Interval = 50}
     Private ReadOnly Respuesta As DialogResult
 
@@ -30,6 +35,9 @@ Public Class Dialogos
                              Where Campo.FieldType Is GetType(String) Select CStr(Campo.GetValue(Forma))
                 Mensajes.Add(Forma.Text & ": " & String.Join(" ", Textos))
                 Forma.DialogResult = Respuesta
+            ElseIf Forma.Modal AndAlso AlMostrar IsNot Nothing AndAlso Not Vistos.Contains(Forma) Then
+                Vistos.Add(Forma)
+                AlMostrar(Forma)
             End If
         Next
     End Sub

@@ -17,6 +17,17 @@ Public Module Entorno
         Return "Data Source=" & Instancia & "; initial catalog = master; user id =" & UsuarioSQL & "; password =" & ClaveSQL
     End Function
 
+    ''' <summary>
+    ''' Runs a batch on master and returns its first result, for setting up and checking tests.
+    ''' </summary>
+    Public Function Consultar(Sql As String) As DataTable
+        Using Conexion As New SqlClient.SqlConnection(CadenaMaster()), Adaptador As New SqlClient.SqlDataAdapter(Sql, Conexion)
+            Dim Tabla As New DataTable
+            Adaptador.Fill(Tabla)
+            Return Tabla
+        End Using
+    End Function
+
     Private Function Valor(Nombre As String, Omision As String) As String
         Dim Texto As String = Environment.GetEnvironmentVariable(Nombre)
         Return If(String.IsNullOrEmpty(Texto), Omision, Texto)

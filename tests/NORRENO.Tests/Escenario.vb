@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Windows.Forms
 
 ''' <summary>
 ''' Test helper: each test runs in a fresh working folder, where the program's "C:\SOLDANEX..."
@@ -15,6 +16,7 @@ Public MustInherit Class Escenario
         Environment.CurrentDirectory = Carpeta
         NORRENO.My.Settings.ConxSQL = ""
         NORRENO.Conex.ConxSQL1 = ""
+        NORRENO.Conex.IdVersion = "1.0.6"
     End Sub
 
     ''' <summary>
@@ -22,6 +24,30 @@ Public MustInherit Class Escenario
     ''' </summary>
     Protected Shared Sub Llamar(Objeto As Object, Nombre As String)
         Objeto.GetType().GetMethod(Nombre, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(Objeto, {Objeto, EventArgs.Empty})
+    End Sub
+
+    ''' <summary>
+    ''' The first connection of job 2, through Form2 with the given password, answering any message.
+    ''' </summary>
+    Protected Shared Function PrimeraConexion(Clave As String) As Dialogos
+        Dim D As New Dialogos()
+        Dim Ventana As NORRENO.Form2 = NORRENO.My.MyProject.Forms.Form2
+        Ventana.TextBox1.Text = Instancia
+        Ventana.TextBox3.Text = UsuarioSQL
+        Ventana.TextBox4.Text = Clave
+        Ventana.TextBox5.Text = "Empresa Prueba"
+        Ventana.ComboBox1.Text = "Venezuela"
+        Llamar(Ventana, "Button1_Click")
+        D.Dispose()
+        Return D
+    End Function
+
+    ''' <summary>
+    ''' Connected, with NORRENO's tables emptied, as a fresh installation.
+    ''' </summary>
+    Protected Shared Sub Conectar()
+        Assert.Empty(PrimeraConexion(ClaveSQL).Mensajes)
+        Consultar("USE NORRENO DELETE FROM BASCONF; DELETE FROM BASBD; DELETE FROM BASFTP; DELETE FROM BASTAREAS; DELETE FROM BASEMAIL; SELECT 1")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
