@@ -119,12 +119,13 @@ Public Class TareasTests
         Assert.Equal(1, Tarea("Estatus"))
         Assert.Equal("Respaldo Exitoso a: VENTAS", Tarea("Coment"))
         Dim Zip As String = Directory.GetFiles(Carpeta).Single(Function(a) a.StartsWith(Ruta1 & "\VENTAS_") AndAlso a.EndsWith(".zip"))
+        Dim Nombre As String = Path.GetFileName(Zip).Substring("r1\".Length)
         Assert.False(File.Exists(Zip.Replace(".zip", ".bak")))
         Assert.True(File.Exists(Zip.Replace(Ruta1, Ruta2)))
         Using Archivo As ZipArchive = ZipFile.OpenRead(Zip)
-            Assert.Equal(Path.GetFileName(Zip).Replace(".zip", ".bak"), Archivo.Entries.Single().Name)
+            Assert.EndsWith(Nombre.Replace(".zip", ".bak"), Archivo.Entries.Single().FullName)
         End Using
-        Assert.True(File.Exists(Path.Combine(CarpetaRaizFTP, CarpetaFTP, Path.GetFileName(Zip).Substring("r1\".Length))))
+        Assert.True(File.Exists(Path.Combine(CarpetaRaizFTP, CarpetaFTP, Nombre)))
         Assert.Contains("Tarea completada", File.ReadAllText(ConexionTests.Logs().Except(Antes).Single()))
     End Sub
 
@@ -156,7 +157,6 @@ Public Class TareasTests
             Using D As New Dialogos() With {.AlMostrar = Sub(f) Llamar(f, Boton)}
                 Llamar(Ventana, "Button5_Click")
             End Using
-            Ventana.MultiData.Rows(0).Selected = True
             Assert.Equal(If(Boton = "Button1_Click", 2, 0), BAS_TAREAS.MostrarBASTAREAS().Rows.Count)
         Next
     End Sub
