@@ -22,7 +22,7 @@ namespace License
             try
             {
                 if (Keys != env.ClaveDll) throw new ArgumentException("El dll no se encutra disponible.");
-                if (ResultFecha()<= 0) throw new ArgumentException("la versión del dll no se encuentra disponible.");
+                if (ResultFecha()< 0) throw new ArgumentException("la versión del dll no se encuentra disponible.");
                 if (!ConexionInternet()) throw new ArgumentException("Sin conexion a internet...");
 
 
