@@ -21,7 +21,8 @@ PIDS=()
 trap 'kill "${PIDS[@]}" 2>/dev/null; wait 2>/dev/null' EXIT
 dotnet stubs/sqlserver/bin/Debug/net10.0/SqlServerStub.dll --data "$WORK/sql" --user sa --password "$BACKEND_SQL_PASSWORD" --port 1433 > "$WORK/sql.log" 2>&1 & PIDS+=($!)
 /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p 2121 -w -d "$BACKEND_FTP_ROOT" -u respaldos -P ftp.2026 > "$WORK/ftp.log" 2>&1 & PIDS+=($!)
-for port in 1433 2121; do
+/usr/bin/python3 tests/Service.Tests/smtp.py 2525 "$BACKEND_SMTP_DIR" > "$WORK/smtp.log" 2>&1 & PIDS+=($!)
+for port in 1433 2121 2525; do
   for _ in $(seq 50); do (echo > /dev/tcp/127.0.0.1/$port) 2>/dev/null && break; sleep 0.2; done
 done
 

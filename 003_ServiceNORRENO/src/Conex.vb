@@ -7,8 +7,8 @@ Imports System.Data.SqlClient
 Module Conex
 
 
-    Public cmd As New SqlCommand
-    Public cnn As New SqlClient.SqlConnection
+    <ThreadStatic> Public cmd As New SqlCommand
+    <ThreadStatic> Public cnn As New SqlClient.SqlConnection
     Public ConxSQL2 As String
     Public conx As String
     ''' <summary>

@@ -595,6 +595,7 @@ Public Class Service1
             If Ruta1_F <> "" Then
 
                 Dim rep As String = My.Application.Info.DirectoryPath + "\LogTareas"
+                My.Computer.FileSystem.CreateDirectory(rep)
                 For Each aite As String In My.Computer.FileSystem.GetFiles(rep)
                     Dim dateCreated As DateTime = My.Computer.FileSystem.GetFileInfo(aite).LastWriteTime
                     If CInt(DateDiff(DateInterval.Day, dateCreated, FechaAct)) >= CantDias_F Then
