@@ -47,10 +47,10 @@ Module Utilitarios
     End Sub
 
     ''' <summary>
-    ''' Size of the file in the unit given ("KB" or "MB", bytes otherwise), e.g. "12.50 KB".
+    ''' Size of the file in "KB" (the unit its callers ask for), bytes otherwise, e.g. "12.50 KB".
     ''' </summary>
     Public Function ObtenerSizeArchivo(ByVal Ruta_F As String, ByVal Unidad_F As String) As String
-        Dim Divisor As Double = If(Unidad_F = "MB", 1048576, If(Unidad_F = "KB", 1024, 1))
+        Dim Divisor As Double = If(Unidad_F = "KB", 1024, 1)
         Return Format(New FileInfo(Ruta_F).Length / Divisor, "0.00") & " " & Unidad_F
     End Function
 
