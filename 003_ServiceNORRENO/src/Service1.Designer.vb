@@ -37,6 +37,7 @@ Partial Class Service1
         '
         'Service1
         '
+        Me.CanPauseAndContinue = True
         Me.ServiceName = "Service1"
 
     End Sub

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Threading
 Imports ServiceNORRENO
 
@@ -193,26 +192,12 @@ Public Class ServicioTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Jobs 14 to 17 under mono-service: paused with SIGUSR1 the queued task stays pending past the next
+    ''' minute, continued with SIGUSR2 it runs, and SIGTERM stops the service.
+    ''' </summary>
     <Fact>
-    Public Sub Job17_pausa_continua_y_para_los_respaldos()
-        Dim S As New Service1
-        Dim Llamar = Sub(Nombre As String, Args As Object()) GetType(Service1).GetMethod(Nombre, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(S, Args)
-        Try
-            Llamar("OnStart", {New String() {}})
-            Assert.Equal({True, True, True}, {S.T1.Enabled, S.T2.Enabled, S.T3.Enabled})
-            Llamar("OnPause", Nothing)
-            Assert.Equal({True, True, False}, {S.T1.Enabled, S.T2.Enabled, S.T3.Enabled})
-            Llamar("OnContinue", Nothing)
-            Assert.True(S.T3.Enabled)
-            Llamar("OnStop", Nothing)
-            Assert.False(S.T3.Enabled)
-        Finally
-            S.T1.Stop() : S.T2.Stop() : S.T3.Stop()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub Job14a16_mono_service_ejecuta_una_tarea_encolada()
+    Public Sub Job14a17_mono_service_pausa_continua_y_ejecuta_una_tarea_encolada()
         Using D As New Dialogos()
             Fuente()
             BAS_TAREAS.InsertarTarea(Tarea("Fuente"))
@@ -221,7 +206,16 @@ Public Class ServicioTests
         Dim Inicio As New ProcessStartInfo("mono-service", "-d:" & Carpeta & " -l:" & Cerrojo & " " & GetType(Service1).Assembly.Location) With {
             .UseShellExecute = False, .WorkingDirectory = Carpeta}
         Process.Start(Inicio).WaitForExit()
+        Assert.True(SpinWait.SpinUntil(Function() File.Exists(Cerrojo) AndAlso File.ReadAllText(Cerrojo).Trim() <> "", 10000), "no lock file")
+        Dim Pid = File.ReadAllText(Cerrojo).Trim()
+        Dim Senal = Sub(Nombre As String) Process.Start("kill", "-" & Nombre & " " & Pid).WaitForExit()
         Try
+            Thread.Sleep(5000)
+            Senal("USR1")
+            Thread.Sleep(70000)
+            Assert.True(Directory.Exists("/proc/" & Pid), "the service ended on SIGUSR1")
+            Assert.Equal("0", Tareas().Rows(0)("Estatus").ToString)
+            Senal("USR2")
             Dim Limite = Now.AddSeconds(120)
             Do While Tareas().Rows(0)("Estatus").ToString <> "1" AndAlso Now < Limite
                 Thread.Sleep(1000)
@@ -229,16 +223,14 @@ Public Class ServicioTests
             Assert.Equal("Respaldo Exitoso a: Fuente", Tareas().Rows(0)("Coment").ToString)
             Assert.Equal({".bak", ".zip"}, Archivos("r1\Fuente_").Select(Function(F) Path.GetExtension(F)).OrderBy(Function(E) E))
         Finally
-            Dim Pid = File.ReadAllText(Cerrojo).Trim()
-            Process.Start("kill", Pid).WaitForExit()
-            For I = 1 To 100
-                Thread.Sleep(200)
-                Try
-                    If File.ReadAllText("/proc/" & Pid & "/stat").Contains(") Z ") Then Exit For
-                Catch
-                    Exit For
-                End Try
-            Next
+            Senal("TERM")
+            Assert.True(SpinWait.SpinUntil(Function()
+                                               Try
+                                                   Return File.ReadAllText("/proc/" & Pid & "/stat").Contains(") Z ")
+                                               Catch
+                                                   Return True
+                                               End Try
+                                           End Function, 20000), "the service did not stop")
         End Try
     End Sub
 End Class
