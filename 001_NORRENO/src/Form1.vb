@@ -495,7 +495,7 @@ Public Class Form1
 
     Private Sub BackgroundWorker2_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker2.DoWork
         EjecutarRespaldosManual()
-        Timer1.Start()
+        Me.Invoke(New MethodInvoker(AddressOf Timer1.Start))
     End Sub
 
     Private Sub BackgroundWorker2_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker2.RunWorkerCompleted
@@ -877,8 +877,8 @@ Public Class Form1
 
                 ' The five-second reload in Timer1_Tick rebinds MultiData. Stopping it keeps RowX
                 ' attached to the grid for the whole run, and it is restarted on every exit path
-                ' below.
-                Timer1.Stop()
+                ' below, each time on the window's thread that owns Timer1.
+                Me.Invoke(New MethodInvoker(AddressOf Timer1.Stop))
                 RichTextBox1.Visible = True
                 Button2.Enabled = False
                 Button3.Enabled = False
@@ -1014,7 +1014,7 @@ Public Class Form1
                 Button5.Enabled = True
                 Button7.Enabled = True
                 T = 0
-                Timer1.Start()
+                Me.Invoke(New MethodInvoker(AddressOf Timer1.Start))
 
                 CargarProgres("", 100, False)
             End If
@@ -1029,7 +1029,7 @@ Public Class Form1
             Button5.Enabled = True
             Button7.Enabled = True
             T = 0
-            Timer1.Start()
+            Me.Invoke(New MethodInvoker(AddressOf Timer1.Start))
             CargarProgres("", 100, False)
         End Try
 

@@ -113,10 +113,36 @@ Public Class TareasTests
         GuardarConfiguracion()
         Dim Ventana As Form1 = CrearTareas()
         Dim Antes As String() = ConexionTests.Logs()
-        Ventana.EjecutarRespaldosManual()
+        ' Button4 as the window runs it, with Timer1 running as after Form1's load, on a thread that
+        ' pumps messages: Timer1 must not tick during the run, and must reload the grid after it.
+        Dim Contexto As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim Mango As IntPtr = Ventana.Handle ' the window's handle, without its Load
+        Dim TicsEnEjecucion As Integer = 0
+        AddHandler Ventana.Timer1.Tick, Sub() If Ventana.BackgroundWorker2.IsBusy Then TicsEnEjecucion += 1
+        Try
+            Ventana.Timer1.Start()
+            Llamar(Ventana, "Button4_Click")
+            Dim Limite As Date = Now.AddSeconds(60)
+            Do While Ventana.BackgroundWorker2.IsBusy AndAlso Now < Limite
+                Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            Loop
+            Assert.Equal(0, TicsEnEjecucion)
+            Assert.Equal(1, Ventana.MultiData.Rows(0).Cells("Estatus").Value)
+            Consultar("USE NORRENO UPDATE BASTAREAS SET Estatus = 4; SELECT 1")
+            Limite = Now.AddSeconds(8)
+            Do While Ventana.MultiData.Rows(0).Cells("Estatus").Value <> 4 AndAlso Now < Limite
+                Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            Loop
+            Assert.Equal(4, Ventana.MultiData.Rows(0).Cells("Estatus").Value)
+        Finally
+            Ventana.Timer1.Stop()
+            Threading.SynchronizationContext.SetSynchronizationContext(Contexto)
+        End Try
 
         Dim Tarea As DataRow = BAS_TAREAS.MostrarBASTAREAS().Rows(0)
-        Assert.Equal(1, Tarea("Estatus"))
         Assert.Equal("Respaldo Exitoso a: VENTAS", Tarea("Coment"))
         Dim Zip As String = Directory.GetFiles(Carpeta).Single(Function(a) a.StartsWith(Ruta1 & "\VENTAS_") AndAlso a.EndsWith(".zip"))
         Dim Nombre As String = Path.GetFileName(Zip).Substring("r1\".Length)
@@ -134,6 +160,7 @@ Public Class TareasTests
         Conectar()
         GuardarConfiguracion("NOEXISTE")
         Dim Ventana As Form1 = CrearTareas()
+        Dim Mango As IntPtr = Ventana.Handle ' the window's handle, without its Load
         Ventana.EjecutarRespaldosManual()
 
         Dim Tarea As DataRow = BAS_TAREAS.MostrarBASTAREAS().Rows(0)
