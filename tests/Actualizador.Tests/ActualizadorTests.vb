@@ -39,29 +39,59 @@ Public Class ActualizadorTests
 
     Declare Function symlink Lib "libc" (Destino As String, Enlace As String) As Integer
     Declare Function unlink Lib "libc" (Ruta As String) As Integer
-    Declare Function chmod Lib "libc" (Ruta As String, Modo As Integer) As Integer
 
-    ' Job 19. Mono starts "C:\SOLDANEX\NORRENO_V_106\NORRENO.exe" as /SOLDANEX/NORRENO_V_106/NORRENO.exe (drive
-    ' letter dropped, "\" turned), so for this test /SOLDANEX links to the working folder's "C:\SOLDANEX\".
+    ' Job 19 with the built NORRENO, in the README's layout: the version folders in /SOLDANEX (here a link to
+    ' the test's folder), and in the working folder "C:\SOLDANEX\" (where the Actualizador lists them),
+    ' "C:\SOLDANEX" (NORRENO's Directorio) and "C:/SOLDANEX" (where Mono's child looks for the exe) linked to
+    ' it, with MONO_PATH at the version folder for NORRENO's libraries.
     <Fact>
-    Sub SinInternet_ArrancaLaVersionLocalYCierra()
-        Dim Exe = Dir & "/C:\SOLDANEX\/NORRENO_V_106/NORRENO.exe", Marca = Dir & "/arrancado"
-        File.WriteAllText(Exe, "#!/bin/sh" & vbLf & "touch '" & Marca & "'" & vbLf)
-        chmod(Exe, &O755)
+    Sub SinInternet_ArrancaElNORRENOLocalYCierra()
+        Dim Versiones = Dir & "/SOLDANEX", Nueva = Dir & "/SOLDANEX/NORRENO_V_107"
+        Directory.CreateDirectory(Nueva)
+        Dim Compilado = Path.GetDirectoryName(GetType(ActualizadorTests).Assembly.Location) & "/../../../../../001_NORRENO/src/bin/Debug/net48"
+        For Each Archivo In Directory.GetFiles(Compilado)
+            File.Copy(Archivo, Nueva & "/" & Path.GetFileName(Archivo))
+        Next
+        Directory.Delete(Dir & "/C:\SOLDANEX\", True)
+        Directory.CreateDirectory(Dir & "/C:")
         unlink("/SOLDANEX")
-        Assert.True(symlink(Dir & "/C:\SOLDANEX\", "/SOLDANEX") = 0, "cannot create the link /SOLDANEX")
+        Assert.True(symlink(Versiones, "/SOLDANEX") = 0, "cannot create the link /SOLDANEX")
+        For Each Enlace In {"C:\SOLDANEX\", "C:\SOLDANEX", "C:/SOLDANEX"}
+            symlink("/SOLDANEX", Dir & "/" & Enlace)
+        Next
         Dim Proxy = WebRequest.DefaultWebProxy
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:9") ' no internet, wherever this runs
+        Environment.SetEnvironmentVariable("MONO_PATH", "/SOLDANEX/NORRENO_V_107")
+        Dim Pid As String = Nothing
         Try
             F.Actualizar()
-            SpinWait.SpinUntil(Function() File.Exists(Marca), 10000)
+            ' An older version, made once the Actualizador has chosen (Linux lists folders in no fixed
+            ' order): NORRENO's start removes it, which shows that it ran.
+            Directory.CreateDirectory(Versiones & "/NORRENO_V_105")
+            SpinWait.SpinUntil(Function()
+                                   Pid = Directory.GetDirectories("/proc").Select(Function(D) Path.GetFileName(D)).FirstOrDefault(
+                                       Function(N) IsNumeric(N) AndAlso LeerCmdline(N).Contains("C:\SOLDANEX\NORRENO_V_107\NORRENO.exe"))
+                                   Return Pid IsNot Nothing
+                               End Function, 10000)
+            Assert.True(Pid IsNot Nothing, "NORRENO.exe was not started")
+            Assert.True(F.IsDisposed, "the form did not close")
+            Assert.True(SpinWait.SpinUntil(Function() Not Directory.Exists(Versiones & "/NORRENO_V_105"), 60000), "NORRENO did not reach its start")
         Finally
+            If Pid IsNot Nothing Then Process.Start("kill", Pid).WaitForExit()
+            If Directory.Exists(Dir & "\LogTareas") Then Directory.Delete(Dir & "\LogTareas", True) ' NORRENO's StartupPath & "\LogTareas"
+            Environment.SetEnvironmentVariable("MONO_PATH", Nothing)
             WebRequest.DefaultWebProxy = Proxy
             unlink("/SOLDANEX")
         End Try
-        Assert.True(File.Exists(Marca), "NORRENO.exe was not started")
-        Assert.True(F.IsDisposed, "the form did not close")
     End Sub
+
+    Shared Function LeerCmdline(Pid As String) As String
+        Try
+            Return File.ReadAllText("/proc/" & Pid & "/cmdline")
+        Catch
+            Return ""
+        End Try
+    End Function
 
     ' Job 20, its download part, against pyftpdlib on loopback, in the order Actualizar joins the steps.
     <Fact>
