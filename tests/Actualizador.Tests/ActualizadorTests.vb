@@ -46,7 +46,8 @@ Public Class ActualizadorTests
     ' it, with MONO_PATH at the version folder for NORRENO's libraries.
     <Fact>
     Sub SinInternet_ArrancaElNORRENOLocalYCierra()
-        Dim Versiones = Dir & "/SOLDANEX", Nueva = Dir & "/SOLDANEX/NORRENO_V_107"
+        Dim Versiones = Dir & "/SOLDANEX"
+        Dim Nueva = Versiones & "/NORRENO_V_107"
         Directory.CreateDirectory(Nueva)
         Dim Compilado = Path.GetDirectoryName(GetType(ActualizadorTests).Assembly.Location) & "/../../../../../001_NORRENO/src/bin/Debug/net48"
         For Each Archivo In Directory.GetFiles(Compilado)
