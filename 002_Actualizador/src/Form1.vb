@@ -11,12 +11,13 @@ Public Class Form1
     Dim ex, ey As Integer
     Dim Arrastre As Boolean
     Dim NH As Integer
+    Dim NHAjustado As Integer = 18
     Dim Apps As String = "NORRENO"
     Dim Ruta_APP As String = "C:\SOLDANEX\"
     Dim NombreExe As String = "Installer_NORRENO.msi"
     Dim Servidor As String = "ftp://ftp.updates.example/NORRENO/"
-    Dim Usuario As String = "updater@updates.example"
-    Dim Password As String = "PASSWORD_PLACEHOLDER"
+    Dim Usuario As String = My.Settings.UsuarioFTP
+    Dim Password As String = My.Settings.PasswordFTP
     Dim SizeFTP As Integer
     Dim DirWeb As String
     Dim DirLoc, LogAct As String
@@ -93,11 +94,13 @@ Public Class Form1
                                 If MsgBox("Existe una actualización de " & Apps & " V_" & VerEnServi & vbCrLf & " Quiere actualizar la aplicación?", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                                     CerrarEjecAct(Apps)
                                     Dim MsgErrDescg As String = CargarArchivos(RutaWeb, RutaLoc, RutaDesc)
-                                    Dim MsgErrAcce As String = CrearAccesoD(RutaDesc)
                                     If MsgErrDescg = "" Then
+                                        Dim MsgErrAcce As String = CrearAccesoD(RutaDesc)
                                         GuardarLog(RutaDesc)
-                                        Close()
                                         Process.Start(RutaDesc & Apps & ".exe")
+                                        Close()
+                                    Else
+                                        Throw New ArgumentException(MsgErrDescg)
                                     End If
                                 Else
                                     Process.Start(RutaLocalApp())
@@ -304,6 +307,8 @@ Public Class Form1
                 dt.Rows.Add(Texto)
                 Texto = Lectura.ReadLine()
             Loop
+            Lectura.Close()
+            Respuesta.Close()
             DirWeb = ""
             For Each row As DataRow In dt.Rows
                 Dim Nombre As String = row.Item("Nombre").ToString
@@ -425,7 +430,8 @@ Public Class Form1
         Dim AltoForm As Integer = Me.Size.Height
         Dim AnchoPanel As Integer = Panel1.Size.Width
         Dim AltoPanel As Integer = Panel1.Size.Height
-        Dim Incremento As Integer = NH - 18
+        Dim Incremento As Integer = NH - NHAjustado
+        NHAjustado = NH
         Me.Size = New Size(AnchoForm, AltoForm + Incremento)
         Panel1.Size = New Size(AnchoPanel, AltoPanel + Incremento)
         Panel1.Top = (Me.Height - Panel1.Height) / 2
@@ -449,8 +455,9 @@ Public Class Form1
     End Sub
 
     Private Sub BackgroundWorker1_DoWork(sender As Object, e As DoWorkEventArgs) Handles BackgroundWorker1.DoWork
-        ' Do some time-consuming work on this thread.
-        Me.Actualizar()
+        ' The update shows its progress and asks in the window's controls, so it runs on the window's thread
+        ' (BeginInvoke: Mono may not yet see that this is another thread while the window loads).
+        Me.EndInvoke(Me.BeginInvoke(New MethodInvoker(AddressOf Me.Actualizar)))
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted

@@ -3,6 +3,7 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Threading
+Imports System.Windows.Forms
 Imports Actualizador
 Imports Xunit
 
@@ -150,6 +151,75 @@ Public Class ActualizadorTests
             Srv.Kill()
         End Try
     End Sub
+
+    ' Job 19 through the window's own start (Load, then BackgroundWorker1): every text of the update is set on the
+    ' window's thread.
+    <Fact>
+    Sub Inicio_ActualizaEnElHiloDeLaVentana()
+        Dim Ventana As Form1 = Nothing, Ajenos As Integer = 0, Fin As New ManualResetEventSlim
+        Dim Hilo As New Thread(Sub()
+                                   Ventana = New Form1()
+                                   AddHandler Ventana.Texto2.TextChanged, Sub()
+                                                                              If Ventana.InvokeRequired Then Ajenos += 1
+                                                                              If Not Ventana.Texto2.Text.EndsWith(". . .") Then Fin.Set() ' not a step: the error
+                                                                          End Sub
+                                   Application.Run(Ventana)
+                               End Sub)
+        SitioPublico.Conectado = False
+        Hilo.SetApartmentState(ApartmentState.STA)
+        Hilo.Start()
+        ' No internet, and no version is installed in /SOLDANEX here: the local start fails and the window shows why.
+        Assert.True(Fin.Wait(20000), "the update did not end")
+        Ventana.Invoke(New MethodInvoker(AddressOf Ventana.Close))
+        Hilo.Join()
+        Assert.Equal(0, Ajenos)
+    End Sub
+
+    ' Job 20 through Actualizar, with the public site answering: when the download fails, the window shows the
+    ' error and no shortcut is made. Here the Linux path check refuses "C:\SOLDANEX\NORRENO_V_107\" (see README).
+    <Fact>
+    Sub ConInternet_DescargaFallida_MuestraElErrorYNoCreaAcceso()
+        Directory.CreateDirectory(CarpetaRaizFTP & "/" & Path.GetFileName(Dir) & "/NORRENO/NORRENO_V_107")
+        Campo("Servidor").SetValue(F, ServidorFTP & "/" & Path.GetFileName(Dir) & "/NORRENO/")
+        Campo("Usuario").SetValue(F, UsuarioFTP)
+        Campo("Password").SetValue(F, ClaveFTP)
+        SitioPublico.Conectado = True
+        Try
+            Using D As New Dialogos()
+                F.Actualizar()
+                Assert.Contains("Existe una actualización de NORRENO V_107", D.Todo)
+            End Using
+        Finally
+            SitioPublico.Conectado = False
+        End Try
+        Assert.StartsWith("Error descargando archivos", F.Texto2.Text)
+        Assert.False(File.Exists("C:\Users\" & Environment.UserName & "\Desktop\NORRENO.lnk"), "shortcut made to a missing program")
+    End Sub
+
+    ''' <summary>
+    ''' Test helper: the public site that ConexionInternet asks, answering only while Conectado.
+    ''' </summary>
+    Class SitioPublico
+        Inherits WebRequest
+        Implements IWebRequestCreate
+        Public Shared Conectado As Boolean
+        Shared ReadOnly Registrado As Boolean = WebRequest.RegisterPrefix("https://www.google.com/", New SitioPublico())
+
+        Function Create(Uri As Uri) As WebRequest Implements IWebRequestCreate.Create
+            Return Me
+        End Function
+
+        Overrides Function GetResponse() As WebResponse
+            If Not Conectado Then Throw New WebException("sin internet")
+            Return New Respuesta()
+        End Function
+
+        Class Respuesta
+            Inherits WebResponse
+            Overrides Sub Close()
+            End Sub
+        End Class
+    End Class
 
     ' The rules both jobs rest on: the version is the number in the folder name, and the local folder is
     ' found by its name (the slip once cut it with Mid(foundDir, 8, ...)).
