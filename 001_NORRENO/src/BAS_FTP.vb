@@ -268,10 +268,10 @@ Module BAS_FTP
             ' size.
             Dim Contents() As Byte = System.IO.File.ReadAllBytes(Ruta1_F + "\" + NombreArch_F)
 
-            Dim ReqStream As System.IO.Stream = Request.GetRequestStream()
-            ReqStream.Write(Contents, 0, Contents.Length)
-            ReqStream.Close()
-            ReqStream.Dispose()
+            Using ReqStream As System.IO.Stream = Request.GetRequestStream()
+                ReqStream.Write(Contents, 0, Contents.Length)
+                ReqStream.Close()
+            End Using
             mensaje = "FTP " + ArchServerFTP + " enviado con exito" + vbCrLf + "Hora fin de subida: " + Format(Now, "H:mm:ss")
             Return mensaje
         Catch ex As Exception

@@ -70,6 +70,8 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='DBSer
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al Mostrar bases de datos", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
+        Finally
+            If cnn.State = ConnectionState.Open Then cnn.Close()
         End Try
 
     End Function

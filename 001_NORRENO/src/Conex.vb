@@ -180,7 +180,7 @@ Module Conex
                 End If
             Next
 
-            Dim conf As DataRow() = dt.Select("CadConex='" & Cadena & "' AND App='NORRENO'")
+            Dim conf As DataRow() = dt.Select("CadConex='" & Cadena.Replace("'", "''") & "' AND App='NORRENO'")
             For Each x As DataRow In conf
                 x.SetField(Of String)(indice, "1")
             Next
@@ -265,8 +265,8 @@ Module Conex
 
             Dim fila As Integer
 
-            ' With zero rows nothing is written and the file keeps its previous content. Removing
-            ' the last remaining connection therefore never reaches disk.
+            ' With zero rows the file is made again with its header alone, as on a first start, so
+            ' removing the last remaining connection reaches disk too.
             If DataTable.Rows.Count > 0 Then
 
                 Using sw As New StreamWriter(Dir_ConexApp)
@@ -293,6 +293,9 @@ Module Conex
 
                 End Using
 
+            Else
+                File.Delete(Dir_ConexApp)
+                CrearDirectorioConexiones()
             End If
 
         Catch ex As Exception
@@ -447,7 +450,7 @@ Module Conex
                     If Form3.Conexiones.Rows(AA).Selected = True Then
                         SelCad = Convert.ToString(Form3.Conexiones.Rows(AA).Cells("CadConex").Value)
                         Dim dt As DataTable = MostrarConexiones()
-                        Dim conf As DataRow() = dt.Select("CadConex ='" & SelCad & "' AND App='NORRENO'")
+                        Dim conf As DataRow() = dt.Select("CadConex ='" & SelCad.Replace("'", "''") & "' AND App='NORRENO'")
                         For Each x As DataRow In conf
                             dt.Rows.Remove(x)
                         Next
@@ -770,6 +773,10 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='IdVer
             MessageBox.Show(ex.Message, "Error al Mostrar Instal", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
 
+        Finally
+            If cnn.State = ConnectionState.Open Then
+                cnn.Close()
+            End If
         End Try
 
     End Function
@@ -870,6 +877,7 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='IdVer
                     Else
                         Paso = Nothing
                     End If
+                    cnnX.Close()
 
                 End If
 

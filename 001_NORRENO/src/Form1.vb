@@ -690,11 +690,13 @@ Public Class Form1
         LogStatusSync("Comprimiendo respaldo " + NameZip + Chr(13) + Chr(10) + _
                       "Hora de inicio: " + Format(Now, "H:mm:ss"))
 
-        ' The compression result is only logged, and the copies below assume the zip exists in
+        ' The compression result is logged, and the copies below assume the zip exists in
         ' Ruta1_F.
-        LogStatusSync(BAS_TAREAS.ComprimirArchivo(RutaOrig, RutaOrig_zip))
+        Dim ResultadoComp As String = BAS_TAREAS.ComprimirArchivo(RutaOrig, RutaOrig_zip)
+        LogStatusSync(ResultadoComp)
 
-        ' With SoloComp "1" only the zip is copied, and the .bak is then removed from Ruta1_F.
+        ' With SoloComp "1" only the zip is copied, and the .bak is then removed from Ruta1_F once
+        ' compressed.
         ' Otherwise both files are copied and the .bak stays.
         If SoloComp_F = "1" Then
 
@@ -725,7 +727,7 @@ Public Class Form1
 
             End If
 
-            If File.Exists(RutaOrig) Then File.Delete(RutaOrig)
+            If File.Exists(RutaOrig) And Not ResultadoComp.StartsWith("Error") Then File.Delete(RutaOrig)
 
         Else
 
@@ -938,11 +940,11 @@ Public Class Form1
                     My.Computer.FileSystem.CreateDirectory(Ruta1L)
                     CargarProgres("Cambiando estatus", 20, True)
                     ' Each status is both stored and copied into the row cells, because the grid
-                    ' is not reloaded until the run ends.
+                    ' is not reloaded until the run ends. The grid is set on the window's thread.
                     LogStatusSync(BAS_TAREAS.CambiarStatusTarea(CodTareaL, 2)) 'En espera
-                    RowX.Cells("Estatus").Value = 2
-                    RowX.Cells("Stat").Value = My.Resources.Cargando_40x40
-                    MultiData.Refresh()
+                    Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Estatus").Value = 2))
+                    Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Stat").Value = My.Resources.Cargando_40x40))
+                    Me.Invoke(New MethodInvoker(AddressOf MultiData.Refresh))
 
                     CargarProgres("Iniciando respaldo en base de datos", 30, True)
                     LogStatusSync("Iniciando respaldo en base de datos . . ." + Chr(13) + Chr(10) +
@@ -957,9 +959,9 @@ Public Class Form1
                         CargarProgres("Error en respaldo de base de datos", 40, True)
                         LogStatusSync(ResRespBD(1))
                         LogStatusSync(BAS_TAREAS.CambiarStatusTarea(CodTareaL, 4)) 'Error
-                        RowX.Cells("Estatus").Value = 4
-                        RowX.Cells("Stat").Value = My.Resources.XP
-                        MultiData.Refresh()
+                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Estatus").Value = 4))
+                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Stat").Value = My.Resources.XP))
+                        Me.Invoke(New MethodInvoker(AddressOf MultiData.Refresh))
                         BAS_TAREAS.CambiarComentTarea(CodTareaL, Trim(ResRespBD(1)))
 
                     Else
@@ -968,9 +970,9 @@ Public Class Form1
                         LogStatusSync(NameFileFin + " Tamaño " + ObtenerSizeArchivo(Ruta1L + "\" + NameFileFin, "KB"))
                         LogStatusSync("Hora final de respaldo: " + Format(Now, "H:mm:ss"))
                         LogStatusSync(BAS_TAREAS.CambiarStatusTarea(CodTareaL, 3)) 'En proceso
-                        RowX.Cells("Estatus").Value = 3
-                        RowX.Cells("Stat").Value = My.Resources.Bak1_40x40
-                        MultiData.Refresh()
+                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Estatus").Value = 3))
+                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Stat").Value = My.Resources.Bak1_40x40))
+                        Me.Invoke(New MethodInvoker(AddressOf MultiData.Refresh))
 
                         'guardar archivo en rutas
                         CargarProgres("Guardando archivos locales", 50, True)
@@ -993,9 +995,9 @@ Public Class Form1
                         BAS_TAREAS.CambiarComentTarea(CodTareaL, "Respaldo Exitoso a: " + DBL)
 
                         LogStatusSync(BAS_TAREAS.CambiarStatusTarea(CodTareaL, 1)) 'Ejecutado
-                        RowX.Cells("Estatus").Value = 1
-                        RowX.Cells("Stat").Value = My.Resources.CheckP
-                        MultiData.Refresh()
+                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Estatus").Value = 1))
+                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Stat").Value = My.Resources.CheckP))
+                        Me.Invoke(New MethodInvoker(AddressOf MultiData.Refresh))
 
                         LogStatusSync("................Tarea completada................")
                         CargarProgres("Tarea completada", 100, True)
@@ -1007,7 +1009,7 @@ Public Class Form1
                 ' Reached whether the row ran or was skipped. T = 0 restarts the five-second
                 ' count, so the next reload comes a full interval later.
                 GuardarLog()
-                CargarDataTareas()
+                Me.Invoke(New MethodInvoker(AddressOf CargarDataTareas))
                 RichTextBox1.Visible = False
                 Button2.Enabled = True
                 Button3.Enabled = True

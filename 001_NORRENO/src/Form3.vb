@@ -46,9 +46,9 @@ Public Class Form3
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Dim Row As DataGridViewRow = Conexiones.CurrentRow
         If Conexiones.Rows.Count > 0 Then
-            ' Only rows with App "SYNCRO" can be deleted; other rows are ignored without a
-            ' message.
-            If CStr(Row.Cells("App").FormattedValue) = "SYNCRO" Then
+            ' Only rows with App "NORRENO", the ones BorrarConexion removes, can be deleted; other
+            ' rows are ignored without a message.
+            If CStr(Row.Cells("App").FormattedValue) = "NORRENO" Then
                 Beep()
                 If MsgBox("Esta Seguro que desea Borrar esta Conexión", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "ALERTA") = MsgBoxResult.Yes Then
                     Conex.BorrarConexion()
@@ -75,9 +75,11 @@ Public Class Form3
         End If
     End Sub
 
+    Private ReadOnly FuenteCeldas As New Font("Microsoft Sans Serif", 8, FontStyle.Regular)
+
     Private Sub Conexiones_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles Conexiones.CellFormatting
-        ' Runs for every painted cell, so this 8 pt font replaces the designer's 8.25 pt styles.
-        e.CellStyle.Font = New Font("Microsoft Sans Serif", 8, FontStyle.Regular)
+        ' Runs for every painted cell, so this 8 pt font, made once, replaces the designer's 8.25 pt styles.
+        e.CellStyle.Font = FuenteCeldas
     End Sub
 
 End Class

@@ -107,6 +107,7 @@ Module Conex
 
         Try
             Dim Conexiones As DataTable = MostrarConexiones()
+            If Conexiones Is Nothing Then Return Nothing ' MENSERROR keeps the loader's reason
 
             Dim DV As New DataView(Conexiones)
             ' Column names in the filter must match the decrypted header text exactly.
@@ -132,6 +133,7 @@ Module Conex
             If IO.File.Exists(Dir_ConexApp) Then
 
                 Dim DT As DataTable = MostrarConexEstatus1()
+                If DT Is Nothing Then Return Nothing ' MENSERROR keeps the reason; ConxSQL1 keeps the last string read
 
                 ' When several profiles are active, only the first one is used.
                 If DT.Rows.Count = 0 Then

@@ -12,6 +12,7 @@ Public Class Service1
     Public BASD_TA As DataTable = New DataTable
     Public Dia As String
     Public Hora As String
+    Public HoraAnt As String
     Public T As Integer
     Public M As Integer
     Public EsLunes As Integer
@@ -63,8 +64,12 @@ Public Class Service1
         ' T is never reset, and T2 is stopped while backups run. Intervals are therefore measured
         ' in counted ticks since start, not wall-clock time; a backup lasting 40 s pushes later
         ' interval tasks back by about 40 s.
-        T = T + 1
-        CargarTime()
+        ' Ticks run on pool threads: a slow tick and the next one take turns, so the shared fields and
+        ' HoraAnt belong to one tick at a time.
+        SyncLock T2
+            T = T + 1
+            CargarTime()
+        End SyncLock
 
     End Sub
     Public Sub Ejecutar3()
@@ -143,10 +148,14 @@ Public Class Service1
 
 
         Dia = Format(Now, "dddd")
+        Dim Desde As String = If(HoraAnt, Format(Now.AddSeconds(-1), "HH:mm:ss"))
         Hora = Format(Now, "HH:mm:ss")
+        HoraAnt = Hora
+        ' T1 may replace ConF_DT during the loop; this tick keeps the table it started with.
+        Dim Conf As DataTable = ConF_DT
 
-        For index As Integer = 0 To ConF_DT.Rows.Count - 1
-            Dim CurrentRow As DataRow = ConF_DT.Rows(index)
+        For index As Integer = 0 To Conf.Rows.Count - 1
+            Dim CurrentRow As DataRow = Conf.Rows(index)
 
             ' Each row is copied into these class fields and into BAS_CONFIG and BAS_FTP, and
             ' CrearTarea reads them back. CrearTarea must therefore run while the current row's
@@ -185,32 +194,34 @@ Public Class Service1
             ' HoraD is turned into the same "HH:mm:ss" text as Hora so the two compare as strings;
             ' a value CDate cannot read throws here.
             HoraT = Format(CDate(CurrentRow("HoraD").ToString), "HH:mm:ss")
+            ' Due when HoraT falls after the previous tick's second and up to this one (across midnight
+            ' too), so a second with no tick, late or while T2 is stopped for backups, is caught by the
+            ' next tick, and a second with two ticks queues once.
+            Dim Toca As Boolean = If(Desde <= Hora, HoraT > Desde And HoraT <= Hora, HoraT > Desde Or HoraT <= Hora)
 
             ' Weekday scheduling wins over EsTiempo when both flags are 1.
             If EsDiario = 1 Then
                 ' Dia comes from the current culture, so these checks only match when it yields
-                ' Spanish day names spelled exactly like this, accents included. The time must
-                ' also match to the second, so a run is queued only on a tick that lands in that
-                ' second.
-                If Dia = "lunes" And EsLunes = 1 And HoraT = Hora Then
+                ' Spanish day names spelled exactly like this, accents included.
+                If Dia = "lunes" And EsLunes = 1 And Toca Then
                     CrearTarea(BAS_CONFIG.CodBas)
 
-                ElseIf Dia = "martes" And EsMartes = 1 And HoraT = Hora Then
+                ElseIf Dia = "martes" And EsMartes = 1 And Toca Then
                     CrearTarea(BAS_CONFIG.CodBas)
 
-                ElseIf Dia = "miércoles" And EsMiercoles = 1 And HoraT = Hora Then
+                ElseIf Dia = "miércoles" And EsMiercoles = 1 And Toca Then
                     CrearTarea(BAS_CONFIG.CodBas)
 
-                ElseIf Dia = "jueves" And EsJueves = 1 And HoraT = Hora Then
+                ElseIf Dia = "jueves" And EsJueves = 1 And Toca Then
                     CrearTarea(BAS_CONFIG.CodBas)
 
-                ElseIf Dia = "viernes" And EsViernes = 1 And HoraT = Hora Then
+                ElseIf Dia = "viernes" And EsViernes = 1 And Toca Then
                     CrearTarea(BAS_CONFIG.CodBas)
 
-                ElseIf Dia = "sábado" And EsSabado = 1 And HoraT = Hora Then
+                ElseIf Dia = "sábado" And EsSabado = 1 And Toca Then
                     CrearTarea(BAS_CONFIG.CodBas)
 
-                ElseIf Dia = "domingo" And EsDomingo = 1 And HoraT = Hora Then
+                ElseIf Dia = "domingo" And EsDomingo = 1 And Toca Then
                     CrearTarea(BAS_CONFIG.CodBas)
                 End If
             ElseIf EsTiempo = 1 Then
@@ -419,9 +430,10 @@ Public Class Service1
         Utilitarios.LogStatusSync("Comprimiendo respaldo " + NombreArchComp_F + vbCrLf + "Hora de inicio: " + Format(Now(), "H:mm:ss"))
         ' Compression must finish before the copies below and before the FTP upload, which both
         ' take this .zip from Ruta1.
-        Utilitarios.LogStatusSync(BAS_TAREAS.ComprimirArchivo(RU, RutaComp))
+        Dim ResultadoComp As String = BAS_TAREAS.ComprimirArchivo(RU, RutaComp)
+        Utilitarios.LogStatusSync(ResultadoComp)
 
-        ' With SoloComp "1" only the .zip is copied and the .bak is then removed from Ruta1;
+        ' With SoloComp "1" only the .zip is copied and the .bak is then removed from Ruta1, once compressed;
         ' otherwise both files are copied and both kept. Files already present at a destination
         ' are never overwritten.
         If SoloComp_F = "1" Then
@@ -462,7 +474,7 @@ Public Class Service1
             End If
 
             'Borramos el archivo bak generado
-            If IO.File.Exists(RU) Then
+            If IO.File.Exists(RU) And Not ResultadoComp.StartsWith("Error") Then
                 IO.File.Delete(RU)
             End If
 

@@ -113,6 +113,10 @@ Module Email_Installer
         Catch ex As SmtpException
             msg.Attachments.Dispose()
             Return "Error" & "|" & "Error enviando correo" & vbNewLine & ex.Message
+        Finally
+            ' Any other exception also releases the attachment files already opened.
+            msg.Dispose()
+            email.Dispose()
         End Try
 
 

@@ -28,6 +28,20 @@ Public Class ConexionTests
     End Sub
 
     <Fact>
+    Public Sub ListaDeConexiones_BorrarLaUnica_LaQuitaDelArchivo()
+        Conectar()
+        Dim Lista As Form3 = NORRENO.My.MyProject.Forms.Form3 ' BorrarConexion reads this instance's grid
+        Lista.Show()
+        Lista.Conexiones.Rows(0).Selected = True
+        Using D As New Dialogos()
+            Llamar(Lista, "Button1_Click")
+            Assert.Single(D.Mensajes)
+        End Using
+        Assert.Empty(Conex.MostrarConexiones().Rows)
+        Lista.Close()
+    End Sub
+
+    <Fact>
     Public Sub Reset_Y_Actualizacion_LaVersionSeComparaComoNumero()
         Conectar()
         Dim Ventana As New Form1()

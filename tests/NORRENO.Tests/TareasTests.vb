@@ -95,6 +95,7 @@ Public Class TareasTests
         Dim Ventana As Form1 = CrearTareas()
         CrearTareas()
         Ventana.CargarDataTareas()
+        Assert.Equal(ConnectionState.Closed, Conex.cnn.State)
         Assert.Equal(2, Ventana.MultiData.Rows.Count)
         Assert.Equal("VENTAS", Ventana.MultiData.Rows(0).Cells("DeesBD").Value)
 
@@ -167,6 +168,14 @@ Public Class TareasTests
         Assert.Equal(4, Tarea("Estatus"))
         Assert.StartsWith("Error ejecutando respaldo", Tarea("Coment").ToString())
         Assert.Contains("NOEXISTE", Tarea("Coment").ToString())
+    End Sub
+
+    <Fact>
+    Public Sub SoloZip_SinZip_ConservaElBak()
+        Directory.CreateDirectory(Ruta1 & "\VENTAS_1.zip") ' a folder where the zip goes: it cannot be written
+        File.WriteAllText(Ruta1 & "\VENTAS_1.bak", "respaldo")
+        Call New Form1().GuardarArchivoEnRutas(Ruta1, "", "", "", "VENTAS_1.bak", "1")
+        Assert.True(File.Exists(Ruta1 & "\VENTAS_1.bak"), "the only backup was deleted")
     End Sub
 
     <Fact>

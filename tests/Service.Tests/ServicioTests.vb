@@ -98,6 +98,14 @@ Public Class ServicioTests
             Loop
             S.CargarTime()
             Assert.Equal({"HOYBD"}, Tareas().Rows.Cast(Of DataRow).Select(Function(R) R("DeesBD").ToString))
+            ' LUEGO's second passes with no tick (a late tick, or T2 stopped while backups run): the next tick
+            ' queues it, and another tick in that same second queues nothing more.
+            Do While Format(Now, "HH:mm:ss") <= Format(Hora.AddSeconds(1), "HH:mm:ss")
+                Thread.Sleep(20)
+            Loop
+            S.CargarTime()
+            S.CargarTime()
+            Assert.Equal({"HOYBD", "LUEGOBD"}, Tareas().Rows.Cast(Of DataRow).Select(Function(R) R("DeesBD").ToString))
             SinMensajes(D)
         End Using
     End Sub
@@ -164,6 +172,15 @@ Public Class ServicioTests
             Assert.Contains("Estatus modificado a Error", File.ReadAllText(Utilitarios.RutaLog))
             SinMensajes(D)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job16_solo_zip_conserva_el_bak_si_no_se_pudo_comprimir()
+        Directory.CreateDirectory(Carpeta & "/r1\Fuente_1.zip") ' a folder where the zip goes: it cannot be written
+        File.WriteAllText(Carpeta & "/r1\Fuente_1.bak", "respaldo")
+        Dim S As New Service1
+        S.GuardarArchivoEnRutas(Carpeta & "/r1", "", "", "", "Fuente_1.bak", "1")
+        Assert.True(File.Exists(Carpeta & "/r1\Fuente_1.bak"), "the only backup was deleted")
     End Sub
 
     <Fact>
