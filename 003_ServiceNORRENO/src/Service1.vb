@@ -12,7 +12,7 @@ Public Class Service1
     Public BASD_TA As DataTable = New DataTable
     Public Dia As String
     Public Hora As String
-    Public HoraAnt As String
+    Public HoraAnt As Date
     Public T As Integer
     Public M As Integer
     Public EsLunes As Integer
@@ -148,9 +148,10 @@ Public Class Service1
 
 
         Dia = Format(Now, "dddd")
-        Dim Desde As String = If(HoraAnt, Format(Now.AddSeconds(-1), "HH:mm:ss"))
         Hora = Format(Now, "HH:mm:ss")
-        HoraAnt = Hora
+        Dim Ahora As Date = Now
+        Dim Desde As Date = If(HoraAnt = Nothing, Ahora.AddSeconds(-1), HoraAnt)
+        HoraAnt = Ahora
         ' T1 may replace ConF_DT during the loop; this tick keeps the table it started with.
         Dim Conf As DataTable = ConF_DT
 
@@ -191,13 +192,14 @@ Public Class Service1
             DBUser = CurrentRow("DBUser").ToString
             DBPasword = CurrentRow("DBPasword").ToString
 
-            ' HoraD is turned into the same "HH:mm:ss" text as Hora so the two compare as strings;
-            ' a value CDate cannot read throws here.
+            ' HoraD is turned into "HH:mm:ss" text, read below as a time of today; a value CDate
+            ' cannot read throws here.
             HoraT = Format(CDate(CurrentRow("HoraD").ToString), "HH:mm:ss")
-            ' Due when HoraT falls after the previous tick's second and up to this one (across midnight
-            ' too), so a second with no tick, late or while T2 is stopped for backups, is caught by the
-            ' next tick, and a second with two ticks queues once.
-            Dim Toca As Boolean = If(Desde <= Hora, HoraT > Desde And HoraT <= Hora, HoraT > Desde Or HoraT <= Hora)
+            ' Due when today's HoraT falls after the previous tick and up to this one, so a second with
+            ' no tick, late or while T2 is stopped for backups, is caught by the next tick, and a second
+            ' with two ticks queues once. A clock set back queues nothing until it passes the last tick.
+            Dim Cuando As Date = Ahora.Date.Add(TimeSpan.Parse(HoraT))
+            Dim Toca As Boolean = Cuando > Desde And Cuando <= Ahora
 
             ' Weekday scheduling wins over EsTiempo when both flags are 1.
             If EsDiario = 1 Then
