@@ -942,9 +942,11 @@ Public Class Form1
                     ' Each status is both stored and copied into the row cells, because the grid
                     ' is not reloaded until the run ends. The grid is set on the window's thread.
                     LogStatusSync(BAS_TAREAS.CambiarStatusTarea(CodTareaL, 2)) 'En espera
-                    Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Estatus").Value = 2))
-                    Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Stat").Value = My.Resources.Cargando_40x40))
-                    Me.Invoke(New MethodInvoker(AddressOf MultiData.Refresh))
+                    Me.Invoke(New MethodInvoker(Sub()
+                                                    RowX.Cells("Estatus").Value = 2
+                                                    RowX.Cells("Stat").Value = My.Resources.Cargando_40x40
+                                                    MultiData.Refresh()
+                                                End Sub))
 
                     CargarProgres("Iniciando respaldo en base de datos", 30, True)
                     LogStatusSync("Iniciando respaldo en base de datos . . ." + Chr(13) + Chr(10) +
@@ -959,9 +961,11 @@ Public Class Form1
                         CargarProgres("Error en respaldo de base de datos", 40, True)
                         LogStatusSync(ResRespBD(1))
                         LogStatusSync(BAS_TAREAS.CambiarStatusTarea(CodTareaL, 4)) 'Error
-                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Estatus").Value = 4))
-                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Stat").Value = My.Resources.XP))
-                        Me.Invoke(New MethodInvoker(AddressOf MultiData.Refresh))
+                        Me.Invoke(New MethodInvoker(Sub()
+                                                        RowX.Cells("Estatus").Value = 4
+                                                        RowX.Cells("Stat").Value = My.Resources.XP
+                                                        MultiData.Refresh()
+                                                    End Sub))
                         BAS_TAREAS.CambiarComentTarea(CodTareaL, Trim(ResRespBD(1)))
 
                     Else
@@ -970,9 +974,11 @@ Public Class Form1
                         LogStatusSync(NameFileFin + " Tamaño " + ObtenerSizeArchivo(Ruta1L + "\" + NameFileFin, "KB"))
                         LogStatusSync("Hora final de respaldo: " + Format(Now, "H:mm:ss"))
                         LogStatusSync(BAS_TAREAS.CambiarStatusTarea(CodTareaL, 3)) 'En proceso
-                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Estatus").Value = 3))
-                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Stat").Value = My.Resources.Bak1_40x40))
-                        Me.Invoke(New MethodInvoker(AddressOf MultiData.Refresh))
+                        Me.Invoke(New MethodInvoker(Sub()
+                                                        RowX.Cells("Estatus").Value = 3
+                                                        RowX.Cells("Stat").Value = My.Resources.Bak1_40x40
+                                                        MultiData.Refresh()
+                                                    End Sub))
 
                         'guardar archivo en rutas
                         CargarProgres("Guardando archivos locales", 50, True)
@@ -995,9 +1001,11 @@ Public Class Form1
                         BAS_TAREAS.CambiarComentTarea(CodTareaL, "Respaldo Exitoso a: " + DBL)
 
                         LogStatusSync(BAS_TAREAS.CambiarStatusTarea(CodTareaL, 1)) 'Ejecutado
-                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Estatus").Value = 1))
-                        Me.Invoke(New MethodInvoker(Sub() RowX.Cells("Stat").Value = My.Resources.CheckP))
-                        Me.Invoke(New MethodInvoker(AddressOf MultiData.Refresh))
+                        Me.Invoke(New MethodInvoker(Sub()
+                                                        RowX.Cells("Estatus").Value = 1
+                                                        RowX.Cells("Stat").Value = My.Resources.CheckP
+                                                        MultiData.Refresh()
+                                                    End Sub))
 
                         LogStatusSync("................Tarea completada................")
                         CargarProgres("Tarea completada", 100, True)

@@ -147,9 +147,9 @@ Public Class Service1
     Public Sub CargarTime()
 
 
-        Dia = Format(Now, "dddd")
-        Hora = Format(Now, "HH:mm:ss")
         Dim Ahora As Date = Now
+        Dia = Format(Ahora, "dddd")
+        Hora = Format(Ahora, "HH:mm:ss")
         Dim Desde As Date = If(HoraAnt = Nothing, Ahora.AddSeconds(-1), HoraAnt)
         HoraAnt = Ahora
         ' T1 may replace ConF_DT during the loop; this tick keeps the table it started with.
