@@ -10,7 +10,7 @@ export BACKEND_FTP_ROOT=$WORK/ftp BACKEND_SMTP_DIR=$WORK/mail
 mkdir -p "$BACKEND_FTP_ROOT" "$BACKEND_SMTP_DIR" "$WORK/sql"
 
 fail=0
-for p in 004_License/src 004_License/example 002_Actualizador/src 003_ServiceNORRENO/src 001_NORRENO/src stubs/sqlserver \
+for p in License/src License/example Actualizador/src ServiceNORRENO/src NORRENO/src stubs/sqlserver \
          tests/License.Tests tests/Actualizador.Tests tests/Service.Tests tests/NORRENO.Tests; do
   [ -d "$p" ] || continue
   dotnet build "$p" -nologo -v q -clp:ErrorsOnly || fail=1

@@ -50,7 +50,7 @@ Public Class ActualizadorTests
         Dim Versiones = Dir & "/SOLDANEX"
         Dim Nueva = Versiones & "/NORRENO_V_107"
         Directory.CreateDirectory(Nueva)
-        Dim Compilado = Path.GetDirectoryName(GetType(ActualizadorTests).Assembly.Location) & "/../../../../../001_NORRENO/src/bin/Debug/net48"
+        Dim Compilado = Path.GetDirectoryName(GetType(ActualizadorTests).Assembly.Location) & "/../../../../../NORRENO/src/bin/Debug/net48"
         For Each Archivo In Directory.GetFiles(Compilado)
             File.Copy(Archivo, Nueva & "/" & Path.GetFileName(Archivo))
         Next
