@@ -110,13 +110,13 @@ Module BAS_FTP
                 ' The command is reused for each row, so its parameters must be cleared before
                 ' being added again.
                 cms.Parameters.Clear()
-                cms.Parameters.AddWithValue("@CodBas", Convert.ToString(CodBas_F))
+                cms.Parameters.AddWithValue("@CodBas", CodBas_F)
                 ' The source columns are Server, User, Pass and Carpeta, not the BASFTP column
                 ' names; the table passed in must use these names.
-                cms.Parameters.AddWithValue("@Servidor", Convert.ToString(dr("Server").ToString()))
-                cms.Parameters.AddWithValue("@Usuario", Convert.ToString(dr("User").ToString()))
-                cms.Parameters.AddWithValue("@Pass", Convert.ToString(dr("Pass").ToString()))
-                cms.Parameters.AddWithValue("@Carpeta", Convert.ToString(dr("Carpeta").ToString()))
+                cms.Parameters.AddWithValue("@Servidor", dr("Server").ToString())
+                cms.Parameters.AddWithValue("@Usuario", dr("User").ToString())
+                cms.Parameters.AddWithValue("@Pass", dr("Pass").ToString())
+                cms.Parameters.AddWithValue("@Carpeta", dr("Carpeta").ToString())
                 cms.ExecuteNonQuery()
             Next
         Catch EX As Exception
@@ -182,8 +182,8 @@ Module BAS_FTP
                 ' The name is the last space-separated field of each detail line, so a line ending
                 ' in " backups" yields "backups". A name containing spaces yields only its last
                 ' word and never matches.
-                Dim Patch() As String = alin.Split(Chr(32))
-                Dim Archivo As String = Patch(Patch.GetUpperBound(0))
+                Dim Campos() As String = alin.Split(Chr(32))
+                Dim Archivo As String = Campos(Campos.GetUpperBound(0))
                 Select Case Archivo 'Lista de archivos somos capaces de añadir condiciones para buscar tipos determinados
                     Case Is = "."
 
@@ -213,8 +213,8 @@ Module BAS_FTP
                 ' por cada linea de archivo/carpeta
                 While Reader2.Peek <> -1
                     Dim alin As String = Reader2.ReadLine
-                    Dim Patch() As String = alin.Split(Chr(32))
-                    Dim Archivo As String = Patch(Patch.GetUpperBound(0))
+                    Dim Campos() As String = alin.Split(Chr(32))
+                    Dim Archivo As String = Campos(Campos.GetUpperBound(0))
                     Select Case Archivo 'Lista de archivos somos capaces de añadir condiciones para buscar tipos determinados
                         Case Is = "."
 
@@ -246,7 +246,6 @@ Module BAS_FTP
         Try
             ' This sets the protocol for the whole process, not just this request.
             Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
-            Dim mensaje As String = ""
             If Not ConexionInternet() Then
                 Throw New ArgumentException("Sin Internet para ejecutar esta acción ! ! !")
             End If
@@ -272,8 +271,7 @@ Module BAS_FTP
                 ReqStream.Write(Contents, 0, Contents.Length)
                 ReqStream.Close()
             End Using
-            mensaje = "FTP " + ArchServerFTP + " enviado con exito" + vbCrLf + "Hora fin de subida: " + Format(Now, "H:mm:ss")
-            Return mensaje
+            Return "FTP " + ArchServerFTP + " enviado con exito" + vbCrLf + "Hora fin de subida: " + Format(Now, "H:mm:ss")
         Catch ex As Exception
             Return "Error enviando FTP" + vbCrLf + ex.Message + vbCrLf + "Hora de exepción: " + Format(Now, "H:mm:ss")
         End Try
@@ -284,11 +282,10 @@ Module BAS_FTP
     ''' Same upload as EnviarArchivoFTP, but the file is streamed in chunks over a passive,
     ''' binary-mode connection.
     ''' </summary>
-    Function EnviarArchivoFTP11(ByRef Server_F As String, User_F As String, Pass_F As String, CarpetaFTP_F As String, Ruta1_F As String, NombreArch_F As String) As String
+    Function EnviarArchivoFTPPorBloques(ByRef Server_F As String, User_F As String, Pass_F As String, CarpetaFTP_F As String, Ruta1_F As String, NombreArch_F As String) As String
 
         Try
             Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
-            Dim mensaje As String = ""
             If Not ConexionInternet() Then
                 Throw New ArgumentException("Sin Internet para ejecutar esta acción ! ! !")
             End If
@@ -308,7 +305,7 @@ Module BAS_FTP
             Using Stream = Request.GetRequestStream
                 Using fs As FileStream = File.OpenRead(Ruta1_F + "\" + NombreArch_F)
                     Dim buffer(bufferLength) As Byte
-                    Dim contentLen As Integer = Nothing
+                    Dim contentLen As Integer
                     ' The loop ends after a read returns 0; that last Write of 0 bytes sends
                     ' nothing.
                     Do
@@ -320,8 +317,7 @@ Module BAS_FTP
                 End Using
                 Stream.Close()
             End Using
-            mensaje = "FTP " + ArchServerFTP + " enviado con exito" + vbCrLf + "Hora fin de subida: " + Format(Now, "H:mm:ss")
-            Return mensaje
+            Return "FTP " + ArchServerFTP + " enviado con exito" + vbCrLf + "Hora fin de subida: " + Format(Now, "H:mm:ss")
         Catch ex As Exception
             Return "Error enviando FTP" + vbCrLf + ex.Message + vbCrLf + "Hora de exepción: " + Format(Now, "H:mm:ss")
         End Try
@@ -371,8 +367,8 @@ Module BAS_FTP
                 Dim Reader2 As New StreamReader(Response2.GetResponseStream())
                 While Reader2.Peek <> -1
                     Dim alin As String = Reader2.ReadLine
-                    Dim Patch() As String = alin.Split(Chr(32)) ' split the line where find blank chr(32)
-                    Dim Archivo As String = Patch(Patch.GetUpperBound(0)) ' choose the last column only archivos
+                    Dim Campos() As String = alin.Split(Chr(32)) ' split the line where find blank chr(32)
+                    Dim Archivo As String = Campos(Campos.GetUpperBound(0)) ' choose the last column only archivos
 
                     Select Case Archivo
                         Case Is = "."

@@ -195,7 +195,7 @@ DECLARE	@RutaBack VARCHAR(MAX)
     ''' time. Codes are 1 to 4. Any other value is still stored, but the returned message then ends
     ''' with an empty status name.
     ''' </summary>
-    Public Function CambiarStatusTarea(ByRef CodTerea_F As String, ByVal Estatus_F As String) As String
+    Public Function CambiarStatusTarea(ByRef CodTarea_F As String, ByVal Estatus_F As String) As String
 
         Call Conexion1()
 
@@ -203,7 +203,7 @@ DECLARE	@RutaBack VARCHAR(MAX)
     UPDATE BASTAREAS SET Estatus=@Estatus,FechaC=GETDATE() WHERE CodTarea=@CodTarea;"
         Dim CMD As New SqlCommand(StrSQL, cnn)
         CMD.Parameters.AddWithValue("@Estatus", If(Estatus_F, ""))
-        CMD.Parameters.AddWithValue("@CodTarea", If(CodTerea_F, ""))
+        CMD.Parameters.AddWithValue("@CodTarea", If(CodTarea_F, ""))
         Try
             CMD.ExecuteNonQuery()
             Dim status_F As String = ""
@@ -234,7 +234,7 @@ DECLARE	@RutaBack VARCHAR(MAX)
     ''' <summary>
     ''' Returns Nothing on success and error text otherwise, so callers test for Nothing.
     ''' </summary>
-    Public Function CambiarComentTarea(ByRef CodTerea_F As String, ByVal Comentario_F As String) As String
+    Public Function CambiarComentTarea(ByRef CodTarea_F As String, ByVal Comentario_F As String) As String
 
         Call Conexion1()
 
@@ -242,7 +242,7 @@ DECLARE	@RutaBack VARCHAR(MAX)
     UPDATE BASTAREAS SET Coment=@Coment WHERE CodTarea=@CodTarea;"
         Dim CMD As New SqlCommand(StrSQL, cnn)
         CMD.Parameters.AddWithValue("@Coment", If(Comentario_F, ""))
-        CMD.Parameters.AddWithValue("@CodTarea", If(CodTerea_F, ""))
+        CMD.Parameters.AddWithValue("@CodTarea", If(CodTarea_F, ""))
         Try
             CMD.ExecuteNonQuery()
             CambiarComentTarea = Nothing
@@ -318,24 +318,24 @@ FROM BASTAREAS ORDER BY CodTarea DESC")
                     ' Every value is sent as text, and the server converts it for the INT columns
                     ' SoloComp, EsFTP and EliminaDias. Those cells must therefore hold numeric
                     ' text. An empty cell becomes '', which converts to 0.
-                    CMD.Parameters.AddWithValue("@DeesBD", Convert.ToString(DR("DeesBD").ToString()))
-                    CMD.Parameters.AddWithValue("@SoloComp", Convert.ToString(DR("SoloComp").ToString()))
-                    CMD.Parameters.AddWithValue("@Ruta1", Convert.ToString(DR("Ruta1").ToString()))
-                    CMD.Parameters.AddWithValue("@Ruta2", Convert.ToString(DR("Ruta2").ToString()))
-                    CMD.Parameters.AddWithValue("@Ruta3", Convert.ToString(DR("Ruta3").ToString()))
-                    CMD.Parameters.AddWithValue("@Ruta4", Convert.ToString(DR("Ruta4").ToString()))
-                    CMD.Parameters.AddWithValue("@EsFTP", Convert.ToString(DR("EsFTP").ToString()))
-                    CMD.Parameters.AddWithValue("@ServerFTP", Convert.ToString(DR("ServerFTP").ToString()))
-                    CMD.Parameters.AddWithValue("@UserFTP", Convert.ToString(DR("UserFTP").ToString()))
-                    CMD.Parameters.AddWithValue("@PassFTP", Convert.ToString(DR("PassFTP").ToString()))
-                    CMD.Parameters.AddWithValue("@CarpetaFTP", Convert.ToString(DR("CarpetaFTP").ToString()))
-                    CMD.Parameters.AddWithValue("@EliminaDias", Convert.ToString(DR("EliminaDias").ToString()))
-                    CMD.Parameters.AddWithValue("@CodBas", Convert.ToString(DR("CodBas").ToString()))
-                    CMD.Parameters.AddWithValue("@DesBas", Convert.ToString(DR("DesBas").ToString()))
-                    CMD.Parameters.AddWithValue("@CodEsta", Convert.ToString(DR("CodEsta").ToString()))
-                    CMD.Parameters.AddWithValue("@DBServer", Convert.ToString(DR("DBServer").ToString()))
-                    CMD.Parameters.AddWithValue("@DBUser", Convert.ToString(DR("DBUser").ToString()))
-                    CMD.Parameters.AddWithValue("@DBPasword", Convert.ToString(DR("DBPasword").ToString()))
+                    CMD.Parameters.AddWithValue("@DeesBD", DR("DeesBD").ToString())
+                    CMD.Parameters.AddWithValue("@SoloComp", DR("SoloComp").ToString())
+                    CMD.Parameters.AddWithValue("@Ruta1", DR("Ruta1").ToString())
+                    CMD.Parameters.AddWithValue("@Ruta2", DR("Ruta2").ToString())
+                    CMD.Parameters.AddWithValue("@Ruta3", DR("Ruta3").ToString())
+                    CMD.Parameters.AddWithValue("@Ruta4", DR("Ruta4").ToString())
+                    CMD.Parameters.AddWithValue("@EsFTP", DR("EsFTP").ToString())
+                    CMD.Parameters.AddWithValue("@ServerFTP", DR("ServerFTP").ToString())
+                    CMD.Parameters.AddWithValue("@UserFTP", DR("UserFTP").ToString())
+                    CMD.Parameters.AddWithValue("@PassFTP", DR("PassFTP").ToString())
+                    CMD.Parameters.AddWithValue("@CarpetaFTP", DR("CarpetaFTP").ToString())
+                    CMD.Parameters.AddWithValue("@EliminaDias", DR("EliminaDias").ToString())
+                    CMD.Parameters.AddWithValue("@CodBas", DR("CodBas").ToString())
+                    CMD.Parameters.AddWithValue("@DesBas", DR("DesBas").ToString())
+                    CMD.Parameters.AddWithValue("@CodEsta", DR("CodEsta").ToString())
+                    CMD.Parameters.AddWithValue("@DBServer", DR("DBServer").ToString())
+                    CMD.Parameters.AddWithValue("@DBUser", DR("DBUser").ToString())
+                    CMD.Parameters.AddWithValue("@DBPasword", DR("DBPasword").ToString())
                     CMD.ExecuteNonQuery()
                 Next
             Catch ex As Exception

@@ -106,11 +106,11 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='DBSer
                 ' The same command is reused, so each row's parameters are cleared first.
                 comm.Parameters.Clear()
                 ' Every row is stored under CodBas_F. Any CodBas column in DT_F is ignored.
-                comm.Parameters.AddWithValue("@CodBas", Convert.ToString(CodBas_F))
+                comm.Parameters.AddWithValue("@CodBas", CodBas_F)
                 ' DT_F must have NameBD and DBServer columns. DBNull values are stored as empty
                 ' strings.
-                comm.Parameters.AddWithValue("@NameBD", Convert.ToString(oRowTAB("NameBD").ToString()))
-                comm.Parameters.AddWithValue("@DBServer", Convert.ToString(oRowTAB("DBServer").ToString()))
+                comm.Parameters.AddWithValue("@NameBD", oRowTAB("NameBD").ToString())
+                comm.Parameters.AddWithValue("@DBServer", oRowTAB("DBServer").ToString())
                 comm.ExecuteNonQuery()
             Next
         Catch ex As Exception

@@ -99,7 +99,7 @@ Module Conex
     ''' </summary>
     Public Sub CrearDirectorioConexiones()
 
-        Dim Saltlin As String = "|"
+        Dim Separador As String = "|"
         Try
 
             My.Computer.FileSystem.CreateDirectory(Directorio)
@@ -114,8 +114,8 @@ Module Conex
 
                     ' The last field gets no separator; a trailing "|" would split into an extra
                     ' header column.
-                    If i = xcont Then Saltlin = ""
-                    Stream.Write(Encriptar(Clave(i)) & Saltlin)
+                    If i = xcont Then Separador = ""
+                    Stream.Write(Encriptar(Clave(i)) & Separador)
 
 
                 Next i
@@ -130,7 +130,7 @@ Module Conex
 
         End Try
 
-        Saltlin = "|"
+        Separador = "|"
 
     End Sub
 
@@ -263,7 +263,7 @@ Module Conex
 
         Try
 
-            Dim fila As Integer
+            Dim columna As Integer
 
             ' With zero rows the file is made again with its header alone, as on a first start, so
             ' removing the last remaining connection reaches disk too.
@@ -271,22 +271,22 @@ Module Conex
 
                 Using sw As New StreamWriter(Dir_ConexApp)
 
-                    For fila = 0 To DataTable.Columns.Count - 2
-                        sw.Write(Encriptar(DataTable.Columns(fila).ColumnName) & "|")
+                    For columna = 0 To DataTable.Columns.Count - 2
+                        sw.Write(Encriptar(DataTable.Columns(columna).ColumnName) & "|")
                     Next
 
                     sw.Write(Encriptar(DataTable.Columns(DataTable.Columns.Count - 1).ColumnName) & Environment.NewLine)
 
                     For nfila As Integer = 0 To DataTable.Rows.Count - 2
-                        For fila = 0 To DataTable.Columns.Count - 2
-                            sw.Write(Encriptar(DataTable.Rows(nfila)(fila).ToString) & "|")
+                        For columna = 0 To DataTable.Columns.Count - 2
+                            sw.Write(Encriptar(DataTable.Rows(nfila)(columna).ToString) & "|")
                         Next
                         sw.Write(Encriptar(DataTable.Rows(nfila)(DataTable.Columns.Count - 1).ToString) & Environment.NewLine)
 
                     Next
 
-                    For fila = 0 To DataTable.Columns.Count - 2
-                        sw.Write(Encriptar(DataTable.Rows(DataTable.Rows.Count - 1)(fila).ToString()) & "|")
+                    For columna = 0 To DataTable.Columns.Count - 2
+                        sw.Write(Encriptar(DataTable.Rows(DataTable.Rows.Count - 1)(columna).ToString()) & "|")
                     Next
 
                     sw.Write(Encriptar(DataTable.Rows(DataTable.Rows.Count - 1)(DataTable.Columns.Count - 1).ToString))
@@ -313,16 +313,16 @@ Module Conex
     Public Function MostrarConexiones() As DataTable
 
         Try
-            Dim xmlFileContents As String = String.Empty
+            Dim contenido As String = String.Empty
             Dim _dataTable As New DataTable
 
             If File.Exists(Dir_ConexApp) Then
-                xmlFileContents = File.ReadAllText(Dir_ConexApp)
+                contenido = File.ReadAllText(Dir_ConexApp)
             Else
                 Return Nothing
             End If
 
-            Dim rows As String() = xmlFileContents.Split(New String() {Environment.NewLine}, StringSplitOptions.None)
+            Dim rows As String() = contenido.Split(New String() {Environment.NewLine}, StringSplitOptions.None)
 
 
             ' Obtener los nombres de las columnas del encabezado.  
@@ -340,8 +340,8 @@ Module Conex
                     If j <= _dataTable.Columns.Count - 1 Then
                         dr(j) = Desencriptar(rows(i).Split("|"c)(j))
                     Else
-                        Throw New Exception(("El número de columnas en fila " & (i + 0) _
-                                    & ("es mayor que la cantidad de columnas en el encabezado.")))
+                        Throw New Exception("El número de columnas en fila " & i _
+                                    & "es mayor que la cantidad de columnas en el encabezado.")
                     End If
                 Next
 
@@ -363,12 +363,9 @@ Module Conex
 
         Try
 
-            Dim dtTable As DataTable
             Dim dtView As DataView = New DataView(MostrarConexiones())
             dtView.RowFilter = "CadConex ='" & Cadena & "' AND App='NORRENO'"
-            dtTable = dtView.ToTable
-
-            Return dtTable
+            Return dtView.ToTable
 
         Catch ex As Exception
 
@@ -386,12 +383,9 @@ Module Conex
 
         Try
 
-            Dim dtTable As DataTable
             Dim dtView As DataView = New DataView(MostrarConexiones())
             dtView.RowFilter = "Status ='1' AND App='NORRENO'"
-            dtTable = dtView.ToTable
-
-            Return dtTable
+            Return dtView.ToTable
 
 
         Catch ex As Exception
@@ -478,10 +472,10 @@ Module Conex
         Conexion1()
 
         Dim SQL As String
-        Dim Repl As Integer = CInt(Replace(IdVersion, ".", ""))
+        Dim IdVersNum As Integer = CInt(Replace(IdVersion, ".", ""))
 
         SQL = "USE NORRENO 
-    UPDATE BASINSTAL SET IdVersion=" & Repl - 1
+    UPDATE BASINSTAL SET IdVersion=" & IdVersNum - 1
 
         Dim cmd As SqlCommand = New SqlCommand(SQL, cnn)
 
@@ -654,15 +648,15 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='IdVer
                 dt = Nothing
             End If
 
-            Dim SQL As String
-            SQL = ""
+            Dim IdServ As String
+            IdServ = ""
             If dt.Rows.Count > 0 Then
-                dt = New DataView(dt) With {.RowFilter = "name ='" & "msdb" & "'"}.ToTable
-                SQL = UCase(dt.Rows(0)("service_broker_guid").ToString())
+                dt = New DataView(dt) With {.RowFilter = "name ='msdb'"}.ToTable
+                IdServ = UCase(dt.Rows(0)("service_broker_guid").ToString())
 
             End If
 
-            Return SQL
+            Return IdServ
 
         Catch ex As Exception
 
@@ -685,7 +679,7 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='IdVer
     ''' </summary>
     Public Sub InsertarRegInstal()
 
-        Dim Repl As Integer = CInt(Replace(IdVersion, ".", ""))
+        Dim IdVersNum As Integer = CInt(Replace(IdVersion, ".", ""))
         Dim SQL As String
 
         Dim NomServ As String = NombreServSQL()
@@ -713,9 +707,9 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='IdVer
                   MERGE BASINSTAL
                   USING (SELECT @NOMESTA AS Estacion) AS SRC ON SRC.Estacion = BASINSTAL.Estacion
                   WHEN MATCHED THEN
-                  UPDATE SET IP = @PIPUPD, Estatus = '1', EsServidor=@ESSERVID,IdVersion=" & +Repl & " 
+                  UPDATE SET IP = @PIPUPD, Estatus = '1', EsServidor=@ESSERVID,IdVersion=" & IdVersNum & " 
                   WHEN NOT MATCHED THEN
-                  INSERT (Estacion,IP,EsServidor,Estatus,IdVersion) VALUES (@NOMESTA,@PIPINS,@ESSERVID,'0'," & +Repl & ");"
+                  INSERT (Estacion,IP,EsServidor,Estatus,IdVersion) VALUES (@NOMESTA,@PIPINS,@ESSERVID,'0'," & IdVersNum & ");"
 
         Dim cmd As SqlCommand = New SqlCommand(SQL, cnn)
         ' AddWithValue with Nothing leaves the parameter unsupplied and the batch fails, hence the
@@ -800,7 +794,7 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='IdVer
 
             If dt.Rows.Count > 0 Then
 
-                IdVersOld = CInt((dt.Rows(0)("IdVersion").ToString()))
+                IdVersOld = CInt(dt.Rows(0)("IdVersion").ToString())
                 If IdVersNew > IdVersOld Then
                     Mensaje = "SI"
                 ElseIf IdVersNew < IdVersOld Then
@@ -830,11 +824,11 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='IdVer
     ''' </summary>
     Public Function CadConexDLL() As String
 
-        Dim Paso As String = ""
+        Dim CadConex As String = ""
 
         Try
 
-            Dim Cadena As String
+            Dim BaseDatos As String
             Dim Instancia As String
             Dim Usuario As String
             Dim Pass As String
@@ -846,11 +840,11 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='IdVer
                 Dim ConexEst1 As DataTable = MostrarConexEstatus1()
 
                 If ConexEst1.Rows.Count = 0 Then
-                    Paso = Nothing
+                    CadConex = Nothing
                 Else
 
                     Instancia = ConexEst1.Rows(0)("DesIstan").ToString()
-                    Cadena = ConexEst1.Rows(0)("DesBD").ToString()
+                    BaseDatos = ConexEst1.Rows(0)("DesBD").ToString()
                     Usuario = ConexEst1.Rows(0)("Usuario").ToString()
                     Pass = ConexEst1.Rows(0)("Pass").ToString()
                     Empresa = ConexEst1.Rows(0)("Descrip").ToString()
@@ -860,9 +854,9 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='IdVer
                     PaisAct = Pais
                     My.Settings.Save()
 
-                    Paso = "Data Source=" & Instancia & "; initial catalog = " & Cadena & "; user id =" & Usuario & "; password =" & Pass
+                    CadConex = "Data Source=" & Instancia & "; initial catalog = " & BaseDatos & "; user id =" & Usuario & "; password =" & Pass
                     Dim cnnX As New SqlConnection
-                    cnnX.ConnectionString = Paso
+                    cnnX.ConnectionString = CadConex
                     cnnX.Open()
                     Dim SQL As String
 
@@ -873,23 +867,23 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='IdVer
                     Dim dr As SqlDataReader = cmdX.ExecuteReader
 
                     If dr.Read Then
-                        Paso = Paso
+                        CadConex = CadConex
                     Else
-                        Paso = Nothing
+                        CadConex = Nothing
                     End If
                     cnnX.Close()
 
                 End If
 
             Else
-                Paso = Nothing
+                CadConex = Nothing
             End If
 
-            ConxSQL1 = Paso
-            My.Settings.ConxSQL = Paso
+            ConxSQL1 = CadConex
+            My.Settings.ConxSQL = CadConex
             My.Settings.Save()
 
-            Return Paso
+            Return CadConex
 
         Catch ex As Exception
 
