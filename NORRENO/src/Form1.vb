@@ -94,7 +94,7 @@ Public Class Form1
                         End If
 
                     Case "SI"
-                        Dim Resul As MsgBoxResult = MsgBox("Se ha detectado una versión inferior a la actual" & Chr(13) & "¿Desea actualizar a la nueva versión " & Conex.IdVersion & "?", vbQuestion + vbYesNo)
+                        Dim Resul As MsgBoxResult = MsgBox("Se ha detectado una versión inferior a la actual" & vbCr & "¿Desea actualizar a la nueva versión " & Conex.IdVersion & "?", vbQuestion + vbYesNo)
 
                         If Resul = MsgBoxResult.Yes Then
                             BotonPres = ""
@@ -198,7 +198,7 @@ Public Class Form1
         ' Hidden columns stay bound because Button3_Click and Button7_Click read server, route and
         ' FTP values from the row cells.
         For Each columnx As DataGridViewColumn In DataBas.Columns
-            If columnx.Name.ToString = "CodBas" Or columnx.Name.ToString = "Descrip" Then
+            If columnx.Name = "CodBas" Or columnx.Name = "Descrip" Then
                 columnx.Visible = True
             Else
                 columnx.Visible = False
@@ -231,7 +231,7 @@ Public Class Form1
 
             For Each columGrid As DataGridViewColumn In MultiData.Columns
 
-                Select Case columGrid.Name.ToString
+                Select Case columGrid.Name
                     ' Stat is the image column added at load. The hidden columns stay bound
                     ' because EjecutarRespaldosManual reads codes, routes, FTP data and
                     ' credentials from the row.
@@ -687,7 +687,7 @@ Public Class Form1
         Dim RutaOrig As String = Ruta1_F + "\" + NombreArch_F
         Dim RutaOrig_zip As String = Ruta1_F + "\" + NameZip
 
-        LogStatusSync("Comprimiendo respaldo " + NameZip + Chr(13) + Chr(10) + _
+        LogStatusSync("Comprimiendo respaldo " + NameZip + vbCrLf + _
                       "Hora de inicio: " + Format(Now, "H:mm:ss"))
 
         ' The compression result is logged, and the copies below assume the zip exists in
@@ -766,7 +766,7 @@ Public Class Form1
         Dim NameZip As String = Mid(NombreArch_F, 1, Len(NombreArch_F) - 4) + ".zip"
 
         If EsFTP_F = "1" Then
-            LogStatusSync("Guardando en FTP " + NameZip + " en:" + Chr(13) + Chr(10) + Server_F + "/" + CarpetaFTP_F + Chr(13) + Chr(10) + _
+            LogStatusSync("Guardando en FTP " + NameZip + " en:" + vbCrLf + Server_F + "/" + CarpetaFTP_F + vbCrLf + _
                           "Hora de subida: " + Format(Now, "H:mm:ss"))
             LogStatusSync(BAS_FTP.EnviarArchivoFTP(Server_F, User_F, Encriptacion.Desencriptar(Pass_F), CarpetaFTP_F, Ruta1_F, NameZip))
         End If
@@ -801,7 +801,7 @@ Public Class Form1
         RichTextBox1.Refresh()
 
         If Cadena_F <> "" Then
-            RichTextBox1.Text = RichTextBox1.Text + Cadena_F + Chr(13) + Chr(10)
+            RichTextBox1.Text = RichTextBox1.Text + Cadena_F + vbCrLf
 
             RichTextBox1.SelectionStart = RichTextBox1.Text.Length
 
@@ -846,16 +846,15 @@ Public Class Form1
         ProgressBar1.Minimum = 0
 
         Dim Barra As String = ""
-        Dim Porcentaje As Integer = Porc_F
         Dim NumVal As Long = 0
 
         ' Porc_F outside 0 to 100 makes ProgressBar.Value throw ArgumentOutOfRangeException.
-        ProgressBar1.Value = Porcentaje
+        ProgressBar1.Value = Porc_F
 
         Texto2.Refresh()
         ' With Maximum 100 the percentage equals the value: 60 gives "60% Mantenimiento de
         ' archivos locales".
-        NumVal = Math.Round(((ProgressBar1.Value * 100) / (ProgressBar1.Maximum)))
+        NumVal = Math.Round(ProgressBar1.Value * 100 / ProgressBar1.Maximum)
 
         Barra = NumVal & "% "
 
@@ -949,7 +948,7 @@ Public Class Form1
                                                 End Sub))
 
                     CargarProgres("Iniciando respaldo en base de datos", 30, True)
-                    LogStatusSync("Iniciando respaldo en base de datos . . ." + Chr(13) + Chr(10) +
+                    LogStatusSync("Iniciando respaldo en base de datos . . ." + vbCrLf +
                                   "Hora de evento: " + Format(Now, "H:mm:ss"))
                     Dim ResRespBD As String()
                     ResRespBD = Split(BAS_TAREAS.RespaldoDataBase(DBL, Ruta1L, NameFileFin), "|")
@@ -1031,7 +1030,7 @@ Public Class Form1
 
         Catch ex As Exception
             MsgBox(ex.Message, vbCritical)
-            LogStatusSync("Error general ejecutando tarea" + Chr(13) + Chr(10) + ex.Message)
+            LogStatusSync("Error general ejecutando tarea" + vbCrLf + ex.Message)
             GuardarLog()
             RichTextBox1.Visible = False
             Button2.Enabled = True

@@ -93,7 +93,7 @@ Public Class Form5
         Return "Data Source=" + TextBox11.Text + "; initial catalog = master; user id =" + TextBox12.Text + "; password =" + TextBox13.Text
     End Function
 
-    Private Function F(ByVal Valor As Boolean) As String
+    Private Function Bandera(ByVal Valor As Boolean) As String
         Return If(Valor, "1", "0")
     End Function
 
@@ -110,10 +110,10 @@ Public Class Form5
                                  "EsJueves,EsViernes,EsSabado,EsDomingo,HoraD,EsTiempo,CadaMin,EliminaDias,DBServer,DBUser,DBPasword").Split(","c)
             dt.Columns.Add(n)
         Next
-        dt.Rows.Add(Cod, TextBox2.Text, F(CheckBox1.Checked), TextBox3.Text, TextBox4.Text, TextBox5.Text, TextBox6.Text,
-                    F(CheckBox9.Checked), F(RadioButton1.Checked), F(CheckBox2.Checked), F(CheckBox3.Checked), F(CheckBox4.Checked),
-                    F(CheckBox5.Checked), F(CheckBox6.Checked), F(CheckBox7.Checked), F(CheckBox8.Checked),
-                    DateTimePicker1.Value.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), F(RadioButton2.Checked),
+        dt.Rows.Add(Cod, TextBox2.Text, Bandera(CheckBox1.Checked), TextBox3.Text, TextBox4.Text, TextBox5.Text, TextBox6.Text,
+                    Bandera(CheckBox9.Checked), Bandera(RadioButton1.Checked), Bandera(CheckBox2.Checked), Bandera(CheckBox3.Checked), Bandera(CheckBox4.Checked),
+                    Bandera(CheckBox5.Checked), Bandera(CheckBox6.Checked), Bandera(CheckBox7.Checked), Bandera(CheckBox8.Checked),
+                    DateTimePicker1.Value.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), Bandera(RadioButton2.Checked),
                     CInt(NumericUpDown1.Value), CInt(NumericUpDown2.Value), TextBox11.Text, TextBox12.Text, Encriptacion.Encriptar(TextBox13.Text))
         GuardarConfig(dt)
 
