@@ -39,7 +39,6 @@ Public Class Form1
     End Sub
 
     Public Sub Actualizar()
-        Dim Text As String
         Try
             CheckForIllegalCrossThreadCalls = False
             CentrarPanel()
@@ -51,18 +50,14 @@ Public Class Form1
             Texto1.Refresh()
             Texto2.Text = "Comprobando acceso a internet . . ."
             Texto2.Refresh()
-            Text = Texto2.Text
-            LogStatus(Text)
-            Texto2.Text = Text
+            LogStatus(Texto2.Text)
             If ConexionInternet() Then
                 ProgressBar1.Value = 40
                 Texto1.Text = ProgressBar1.Value.ToString & "% Completado"
                 Texto1.Refresh()
                 Texto2.Text = "Comprobando nombre de carpeta de FTP . . ."
                 Texto2.Refresh()
-                Text = Texto2.Text
-                LogStatus(Text)
-                Texto2.Text = Text
+                LogStatus(Texto2.Text)
                 Dim MsjError As String = NombreCarpetaFTP()
                 If MsjError = "" Then
                     ProgressBar1.Value = 60
@@ -70,9 +65,7 @@ Public Class Form1
                     Texto1.Refresh()
                     Texto2.Text = "Comprobando nombre de carpeta local . . ."
                     Texto2.Refresh()
-                    Text = Texto2.Text
-                    LogStatus(Text)
-                    Texto2.Text = Text
+                    LogStatus(Texto2.Text)
                     MsjError = NombreCarpetaSOLDANEX()
                     If MsjError = "" Then
                         ProgressBar1.Value = 80
@@ -80,9 +73,7 @@ Public Class Form1
                         Texto1.Refresh()
                         Texto2.Text = "Comprobando instalación de APP . . ."
                         Texto2.Refresh()
-                        Text = Texto2.Text
-                        LogStatus(Text)
-                        Texto2.Text = Text
+                        LogStatus(Texto2.Text)
                         If DirWeb <> "" And DirLoc <> "" Then
                             Dim VerEnServi As Integer = ExtraerNumerosCadena(DirWeb)
                             Dim VerLocal As Integer = ExtraerNumerosCadena(DirLoc)
@@ -95,7 +86,7 @@ Public Class Form1
                                     CerrarEjecAct(Apps)
                                     Dim MsgErrDescg As String = CargarArchivos(RutaWeb, RutaLoc, RutaDesc)
                                     If MsgErrDescg = "" Then
-                                        Dim MsgErrAcce As String = CrearAccesoD(RutaDesc)
+                                        CrearAccesoD(RutaDesc)
                                         GuardarLog(RutaDesc)
                                         Process.Start(RutaDesc & Apps & ".exe")
                                         Close()
@@ -112,9 +103,7 @@ Public Class Form1
                                 Texto1.Refresh()
                                 Texto2.Text = "No hay actualizaciones disponibles en este momento ! ! ! . . ."
                                 Texto2.Refresh()
-                                Text = Texto2.Text
-                                LogStatus(Text)
-                                Texto2.Text = Text
+                                LogStatus(Texto2.Text)
                                 Process.Start(RutaLocalApp())
                                 Close()
                             End If
@@ -125,9 +114,7 @@ Public Class Form1
                             Texto2.Text = "Probemas con rutas de App . . ." & vbCrLf & "RutaWeb: " & DirWeb _
                             & vbCrLf & "RutaLoc: " & DirLoc
                             Texto2.Refresh()
-                            Text = Texto2.Text
-                            LogStatus(Text)
-                            Texto2.Text = Text
+                            LogStatus(Texto2.Text)
                         End If
                     Else
                         Throw New ArgumentException(MsjError)
@@ -144,20 +131,15 @@ Public Class Form1
             Texto2.Text = ex.Message
             Texto2.Refresh()
             CentrarPanel()
-            Text = Texto2.Text
-            LogStatus(Text)
-            Texto2.Text = Text
+            LogStatus(Texto2.Text)
         End Try
 
     End Sub
     Public Sub CerrarEjecAct(ByRef NombProces As String)
-        Dim M As String
         Try
             Texto2.Refresh()
             Texto2.Text = "Cerrando ejecutables activos"
-            M = Texto2.Text
-            LogStatus(M)
-            Texto2.Text = M
+            LogStatus(Texto2.Text)
             Dim Procx As Process() = System.Diagnostics.Process.GetProcessesByName(NombProces)
             If Procx.Length > 0 Then
                 Dim proceso As Process = Process.GetCurrentProcess()
@@ -168,16 +150,12 @@ Public Class Form1
                 Next
                 Texto2.Refresh()
                 Texto2.Text = "Ejecutables cerrados"
-                M = Texto2.Text
-                LogStatus(M)
-                Texto2.Text = M
+                LogStatus(Texto2.Text)
             End If
         Catch ex As Exception
             Texto2.Refresh()
             Texto2.Text = "Error cerrando ejecutables . . ." & vbCrLf & ex.Message
-            M = Texto2.Text
-            LogStatus(M)
-            Texto2.Text = M
+            LogStatus(Texto2.Text)
         End Try
     End Sub
     Public Function CargarArchivos(ByRef RutaWeb As String, RutaLoc As String, RutaDes As String) As String
@@ -185,8 +163,7 @@ Public Class Form1
         Dim Lectura As StreamReader
         Dim ListaEstructura As List(Of String)
         Dim Texto As String
-        Dim Leer_Conf As Integer
-        Dim M As String
+        Dim CantArchivos As Integer
         Try
             CentrarPanel()
             If Not RutaDentroDe(Ruta_APP, RutaDes) Then
@@ -213,8 +190,8 @@ Public Class Form1
 
             Lectura.Close()
 
-            Leer_Conf = ListaEstructura.Count
-            ProgressBar1.Maximum = Leer_Conf
+            CantArchivos = ListaEstructura.Count
+            ProgressBar1.Maximum = CantArchivos
             ProgressBar1.Minimum = 0
 
             Using DescargaWEB As New WebClient
@@ -222,22 +199,20 @@ Public Class Form1
                 DescargaWEB.Credentials = New NetworkCredential(Usuario, Password)
                 For i As Integer = 0 To ListaEstructura.Count - 1
                     Texto1.Refresh()
-                    Texto1.Text = Format(100 / Leer_Conf * (i + 1), "##0.##") & " % . . ."
+                    Texto1.Text = Format(100 / CantArchivos * (i + 1), "##0.##") & " % . . ."
                     ProgressBar1.Refresh()
                     ProgressBar1.Value = i + 1   'Actualiza valores de la barra de progreso
-                    Dim NombreDoc As String = ListaEstructura(i).ToString.TrimEnd(".")   'Extrae nombre de documento
+                    Dim NombreDoc As String = ListaEstructura(i).TrimEnd(".")   'Extrae nombre de documento
                     If NombreDoc <> "" Then
                         Texto2.Text = "Actualizando  " & NombreDoc & "  Espere por favor . . ."
                         Texto2.Refresh()
-                        M = Texto2.Text
-                        LogStatus(M)
-                        Texto2.Text = M
+                        LogStatus(Texto2.Text)
                         Dim RutaLoc_Arch As String = RutaLoc & NombreDoc
                         Dim RutaDesc_Arch As String = RutaDes & NombreDoc
                         If Not RutaDentroDe(RutaDes, RutaDesc_Arch) Then
                             Throw New IOException("Nombre de archivo no válido: " & NombreDoc)
                         End If
-                        Dim RutaWpp_Arch As String = RutaWeb & NombreDoc
+                        Dim RutaWeb_Arch As String = RutaWeb & NombreDoc
                         Dim ArchiverApps As String = Apps & ".exe"
                         Dim ArchiverApps_conf As String = Apps & ".exe.config"
                         Dim ArchiverApps_Act As String = "Actualizador.exe"
@@ -246,7 +221,7 @@ Public Class Form1
                             My.Computer.FileSystem.CopyFile(RutaLoc_Arch, RutaDesc_Arch)
                         Else
                             My.Computer.FileSystem.CreateDirectory(RutaDes)
-                            DescargaWEB.DownloadFile(RutaWpp_Arch, RutaDesc_Arch)
+                            DescargaWEB.DownloadFile(RutaWeb_Arch, RutaDesc_Arch)
                         End If
                     End If
                 Next
@@ -257,17 +232,13 @@ Public Class Form1
                     Dim NombreCarpeta As String = Path.GetFileName(foundDir)
                     Texto2.Refresh()
                     Texto2.Text = "Actualizando  " & NombreCarpeta & "  Espere por favor . . ."
-                    M = Texto2.Text
-                    LogStatus(M)
-                    Texto2.Text = M
+                    LogStatus(Texto2.Text)
                     My.Computer.FileSystem.CopyDirectory(foundDir, RutaDes & "\" & NombreCarpeta)
                 Next
 
                 Texto2.Refresh()
                 Texto2.Text = "Descarga completada . . ."
-                M = Texto2.Text
-                LogStatus(M)
-                Texto2.Text = M
+                LogStatus(Texto2.Text)
             End Using
             Return ""
         Catch ex As Exception
@@ -365,12 +336,9 @@ Public Class Form1
                 Kill(Ubi)
             End If
 
-            Dim M As String
             Texto2.Refresh()
             Texto2.Text = "Creando accesos directos..."
-            M = Texto2.Text
-            LogStatus(M)
-            Texto2.Text = M
+            LogStatus(Texto2.Text)
             Dim UserName As String = Environment.UserName
             Dim DirecAccesoD As String = "C:\Users\" & UserName & "\Desktop\" & Apps & ".lnk"
             Dim objShell As Object = CreateObject("WScript.Shell")
@@ -382,12 +350,10 @@ Public Class Form1
             objShortCut.Save()
             Texto2.Refresh()
             Texto2.Text = "Accesos directo creado con exito . . ."
-            M = Texto2.Text
-            LogStatus(M)
-            Texto2.Text = M
+            LogStatus(Texto2.Text)
             Return ""
         Catch ex As Exception
-            Return "Error creando acceso directo . . ." & vbCrLf & ex.Message.ToString
+            Return "Error creando acceso directo . . ." & vbCrLf & ex.Message
         End Try
     End Function
     Public Function ConexionInternet() As Boolean
