@@ -68,16 +68,16 @@ Module Conex
             ' every following line is one row with encrypted fields in the same order.
             Dim texto As String() = TextoBD.Split(New String() {Environment.NewLine}, StringSplitOptions.None)
 
-            For i As Integer = 0 To texto(0).Split("|").Length - 1 Step 1
+            For i As Integer = 0 To texto(0).Split("|").Length - 1
                 Dim NomColumna As String = Encriptacion.Desencriptar(texto(0).Split("|")(i))
                 DTConexiones.Columns.Add(NomColumna)
             Next
 
-            For x As Integer = 1 To texto.Length - 1 Step 1
+            For x As Integer = 1 To texto.Length - 1
 
                 Dim row As DataRow = DTConexiones.NewRow()
 
-                For i As Integer = 0 To texto(x).Split("|").Length - 1 Step 1
+                For i As Integer = 0 To texto(x).Split("|").Length - 1
 
                     Dim Descifrado As String = Encriptacion.Desencriptar(texto(x).Split("|")(i))
 
@@ -86,7 +86,7 @@ Module Conex
                     If i <= DTConexiones.Columns.Count - 1 Then
                         row(i) = Descifrado
                     Else
-                        Throw New Exception("El número de columnas en fila " & x + 0 & "es mayor que la cantidad de columnas en el encabezado.")
+                        Throw New Exception("El número de columnas en fila " & x & "es mayor que la cantidad de columnas en el encabezado.")
                     End If
                 Next
                 DTConexiones.Rows.Add(row)
@@ -157,7 +157,7 @@ Module Conex
 
             ' With no file or no active row, Nothing is also saved to the setting, so ConxSQL1
             ' starts empty on the next load.
-            ConxSQL1 = CStr(cadconex)
+            ConxSQL1 = cadconex
 
             My.Settings.ConxSQL = cadconex
             My.Settings.Save()

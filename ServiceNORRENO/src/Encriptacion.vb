@@ -42,13 +42,11 @@ Module Encriptacion
     End Function
 
     Public Function EncTo64(ByVal Input As String) As String
-        Dim tmpstr As String
         Dim bytToConvert() As Byte
         ' ASCII turns non-ASCII characters into "?", so they do not survive a round trip.
         bytToConvert = System.Text.Encoding.ASCII.GetBytes(Input)
         'Encrypt
-        tmpstr = Convert.ToBase64String(bytToConvert)
-        Return tmpstr
+        Return Convert.ToBase64String(bytToConvert)
     End Function
 
     Public Function DesTo64(ByVal Input As String) As String

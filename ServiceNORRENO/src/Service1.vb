@@ -232,7 +232,7 @@ Public Class Service1
                 ' is queued each time T is an exact multiple of CadaMin*60. With CadaMin = 5, T =
                 ' 600 gives "2" and queues, while T = 601 gives "2.0033..." and does not. With
                 ' CadaMin = 0 the quotient is Infinity or NaN, which never parses.
-                Dim R As String = CDbl(T) / CDbl((CadaMin * 60))
+                Dim R As String = T / (CadaMin * 60)
                 Dim L As Integer
                 If R <> "0" Then
                     If Integer.TryParse(R, L) Then
@@ -401,7 +401,7 @@ Public Class Service1
                     Utilitarios.LogStatusSync("................Tarea completada................")
                     Utilitarios.GuardarLog()
                     If Email_Installer.DatEmail.TipoEmail = "2" Then
-                        Dim rep As String = EnviarCorreoRespaldo(Utilitarios.RutaLog)
+                        EnviarCorreoRespaldo(Utilitarios.RutaLog)
                     End If
                 End If
 
@@ -413,7 +413,7 @@ Public Class Service1
             Utilitarios.LogStatusSync("Error general ejecutando tarea" + vbCrLf + ex.Message)
             Utilitarios.GuardarLog()
             If Email_Installer.DatEmail.TipoEmail = "1" Then
-                Dim rep As String = EnviarCorreoRespaldo(Utilitarios.RutaLog)
+                EnviarCorreoRespaldo(Utilitarios.RutaLog)
             End If
 
 
@@ -425,14 +425,14 @@ Public Class Service1
         ' "Name_dd_MM_yyyy_HH_mm.zip". The name must be at least four characters long.
         Dim NombreArchComp_F = Mid(NombreArch_F, 1, Len(NombreArch_F) - 4) + ".zip"
 
-        Dim RU As String = Ruta1_F + "\" + NombreArch_F
+        Dim RutaBak As String = Ruta1_F + "\" + NombreArch_F
         Dim RutaComp As String = Ruta1_F + "\" + NombreArchComp_F
 
         'Comprimimos el archivo
         Utilitarios.LogStatusSync("Comprimiendo respaldo " + NombreArchComp_F + vbCrLf + "Hora de inicio: " + Format(Now(), "H:mm:ss"))
         ' Compression must finish before the copies below and before the FTP upload, which both
         ' take this .zip from Ruta1.
-        Dim ResultadoComp As String = BAS_TAREAS.ComprimirArchivo(RU, RutaComp)
+        Dim ResultadoComp As String = BAS_TAREAS.ComprimirArchivo(RutaBak, RutaComp)
         Utilitarios.LogStatusSync(ResultadoComp)
 
         ' With SoloComp "1" only the .zip is copied and the .bak is then removed from Ruta1, once compressed;
@@ -476,8 +476,8 @@ Public Class Service1
             End If
 
             'Borramos el archivo bak generado
-            If IO.File.Exists(RU) And Not ResultadoComp.StartsWith("Error") Then
-                IO.File.Delete(RU)
+            If IO.File.Exists(RutaBak) And Not ResultadoComp.StartsWith("Error") Then
+                IO.File.Delete(RutaBak)
             End If
 
         Else
@@ -542,16 +542,16 @@ Public Class Service1
             Dim FechaAct As DateTime = Now()
 
             If Ruta1_F <> "" Then
-                For Each aite As String In My.Computer.FileSystem.GetFiles(Ruta1_F)
-                    Dim dateCreated As DateTime = My.Computer.FileSystem.GetFileInfo(aite).LastWriteTime
+                For Each Archivo As String In My.Computer.FileSystem.GetFiles(Ruta1_F)
+                    Dim FechaModif As DateTime = My.Computer.FileSystem.GetFileInfo(Archivo).LastWriteTime
 
                     ' DateDiff by Day counts calendar-day boundaries: a file written at 23:59 is 1
                     ' day old at 00:01 the next day.
-                    If CInt(DateDiff(DateInterval.Day, dateCreated, FechaAct)) >= CantDias_F Then
+                    If CInt(DateDiff(DateInterval.Day, FechaModif, FechaAct)) >= CantDias_F Then
                         ' The Like patterns test the whole path, not just the file name, so an
                         ' underscore or ".zip" in a folder name also counts.
-                        If aite Like "*_*" And (aite Like "*.zip*" Or aite Like "*.bak*") Then
-                            IO.File.Delete(aite)
+                        If Archivo Like "*_*" And (Archivo Like "*.zip*" Or Archivo Like "*.bak*") Then
+                            IO.File.Delete(Archivo)
                         End If
 
                     Else
@@ -562,11 +562,11 @@ Public Class Service1
             End If
 
             If Ruta2_F <> "" Then
-                For Each aite As String In My.Computer.FileSystem.GetFiles(Ruta2_F)
-                    Dim dateCreated As DateTime = My.Computer.FileSystem.GetFileInfo(aite).LastWriteTime
-                    If CInt(DateDiff(DateInterval.Day, dateCreated, FechaAct)) >= CantDias_F Then
-                        If aite Like "*_*" And (aite Like "*.zip*" Or aite Like "*.bak*") Then
-                            IO.File.Delete(aite)
+                For Each Archivo As String In My.Computer.FileSystem.GetFiles(Ruta2_F)
+                    Dim FechaModif As DateTime = My.Computer.FileSystem.GetFileInfo(Archivo).LastWriteTime
+                    If CInt(DateDiff(DateInterval.Day, FechaModif, FechaAct)) >= CantDias_F Then
+                        If Archivo Like "*_*" And (Archivo Like "*.zip*" Or Archivo Like "*.bak*") Then
+                            IO.File.Delete(Archivo)
                         End If
                     Else
 
@@ -576,11 +576,11 @@ Public Class Service1
             End If
 
             If Ruta3_F <> "" Then
-                For Each aite As String In My.Computer.FileSystem.GetFiles(Ruta3_F)
-                    Dim dateCreated As DateTime = My.Computer.FileSystem.GetFileInfo(aite).LastWriteTime
-                    If CInt(DateDiff(DateInterval.Day, dateCreated, FechaAct)) >= CantDias_F Then
-                        If aite Like "*_*" And (aite Like "*.zip*" Or aite Like "*.bak*") Then
-                            IO.File.Delete(aite)
+                For Each Archivo As String In My.Computer.FileSystem.GetFiles(Ruta3_F)
+                    Dim FechaModif As DateTime = My.Computer.FileSystem.GetFileInfo(Archivo).LastWriteTime
+                    If CInt(DateDiff(DateInterval.Day, FechaModif, FechaAct)) >= CantDias_F Then
+                        If Archivo Like "*_*" And (Archivo Like "*.zip*" Or Archivo Like "*.bak*") Then
+                            IO.File.Delete(Archivo)
                         End If
                     Else
 
@@ -590,11 +590,11 @@ Public Class Service1
             End If
 
             If Ruta4_F <> "" Then
-                For Each aite As String In My.Computer.FileSystem.GetFiles(Ruta4_F)
-                    Dim dateCreated As DateTime = My.Computer.FileSystem.GetFileInfo(aite).LastWriteTime
-                    If CInt(DateDiff(DateInterval.Day, dateCreated, FechaAct)) >= CantDias_F Then
-                        If aite Like "*_*" And (aite Like "*.zip*" Or aite Like "*.bak*") Then
-                            IO.File.Delete(aite)
+                For Each Archivo As String In My.Computer.FileSystem.GetFiles(Ruta4_F)
+                    Dim FechaModif As DateTime = My.Computer.FileSystem.GetFileInfo(Archivo).LastWriteTime
+                    If CInt(DateDiff(DateInterval.Day, FechaModif, FechaAct)) >= CantDias_F Then
+                        If Archivo Like "*_*" And (Archivo Like "*.zip*" Or Archivo Like "*.bak*") Then
+                            IO.File.Delete(Archivo)
                         End If
                     Else
 
@@ -608,20 +608,20 @@ Public Class Service1
             ' names containing an underscore are removed.
             If Ruta1_F <> "" Then
 
-                Dim rep As String = My.Application.Info.DirectoryPath + "\LogTareas"
-                My.Computer.FileSystem.CreateDirectory(rep)
-                For Each aite As String In My.Computer.FileSystem.GetFiles(rep)
-                    Dim dateCreated As DateTime = My.Computer.FileSystem.GetFileInfo(aite).LastWriteTime
-                    If CInt(DateDiff(DateInterval.Day, dateCreated, FechaAct)) >= CantDias_F Then
-                        If aite Like "*_*" And (aite Like "*.txt*") Then
-                            IO.File.Delete(aite)
+                Dim RutaLogs As String = My.Application.Info.DirectoryPath + "\LogTareas"
+                My.Computer.FileSystem.CreateDirectory(RutaLogs)
+                For Each Archivo As String In My.Computer.FileSystem.GetFiles(RutaLogs)
+                    Dim FechaModif As DateTime = My.Computer.FileSystem.GetFileInfo(Archivo).LastWriteTime
+                    If CInt(DateDiff(DateInterval.Day, FechaModif, FechaAct)) >= CantDias_F Then
+                        If Archivo Like "*_*" And (Archivo Like "*.txt*") Then
+                            IO.File.Delete(Archivo)
                         End If
                     Else
 
                     End If
                 Next
 
-                Utilitarios.LogStatusSync("Plan de mantenimiento ejecutado en: " + rep)
+                Utilitarios.LogStatusSync("Plan de mantenimiento ejecutado en: " + RutaLogs)
             End If
 
         End If
@@ -655,12 +655,12 @@ Public Class Service1
     End Sub
 
     Public Function EnviarCorreoRespaldo(ByRef Ruta_Adjunto As String) As String
-        Dim Err As String = ""
+        Dim Resultado As String = ""
 
         ' Any missing mail setting, or port "0", skips sending and returns an empty string, as
         ' does TipoEmail "0".
         If Email_Installer.DatEmail.IMailHost = "" Or Email_Installer.DatEmail.IMailPort = "0" Or Email_Installer.DatEmail.IMailUser = "" Or Email_Installer.DatEmail.IMailPwd = "" Or Email_Installer.DatEmail.IMailSender = "" Or Email_Installer.DatEmail.IMailDest1 = "" Then
-            Err = ""
+            Resultado = ""
         Else
 
             If Email_Installer.DatEmail.TipoEmail <> "0" Then
@@ -671,15 +671,15 @@ Public Class Service1
 
                 'Comprobamos si hubo algun error en el seteo de datos 
                 If respuesta(0) = "Error" Then
-                    Err = respuesta(1)
+                    Resultado = respuesta(1)
                 Else
-                    Err = respuesta(0)
+                    Resultado = respuesta(0)
                 End If
             End If
 
         End If
 
-        Return Err
+        Return Resultado
 
     End Function
 

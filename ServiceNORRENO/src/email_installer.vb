@@ -79,7 +79,7 @@ Module Email_Installer
             'Adjuntar varios archivos
             If RutaAdjunto <> "" Then
                 ' A missing attachment file throws outside the SmtpException handler.
-                For i As Integer = 0 To CadArchivos.LongCount - 1 Step 1
+                For i As Integer = 0 To CadArchivos.LongCount - 1
                     Dim att As New Attachment(CadArchivos(i))
                     msg.Attachments.Add(att)
                 Next
