@@ -9,7 +9,7 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Jobs 19 and 20 of the Actualizador. Each test runs in a fresh working folder, where the program's
+' The Actualizador without and with internet. Each test runs in a fresh working folder, where the program's
 ' "C:\SOLDANEX\..." paths are folders and files of those literal names (Linux).
 Public Class ActualizadorTests
     Implements IDisposable
@@ -41,7 +41,7 @@ Public Class ActualizadorTests
     Declare Function symlink Lib "libc" (Destino As String, Enlace As String) As Integer
     Declare Function unlink Lib "libc" (Ruta As String) As Integer
 
-    ' Job 19 with the built NORRENO, in the README's layout: the version folders in /SOLDANEX (here a link to
+    ' Without internet, with the built NORRENO, in the README's layout: the version folders in /SOLDANEX (here a link to
     ' the test's folder), and in the working folder "C:\SOLDANEX\" (where the Actualizador lists them),
     ' "C:\SOLDANEX" (NORRENO's Directorio) and "C:/SOLDANEX" (where Mono's child looks for the exe) linked to
     ' it, with MONO_PATH at the version folder for NORRENO's libraries.
@@ -95,7 +95,7 @@ Public Class ActualizadorTests
         End Try
     End Function
 
-    ' Job 20, its download part, against pyftpdlib on loopback, in the order Actualizar joins the steps.
+    ' With internet, the download part, against pyftpdlib on loopback, in the order Actualizar joins the steps.
     <Fact>
     Sub ConInternet_DescargaCopiaCreaAccesoYLog()
         Dim Web = Dir & "/ftp/NORRENO/NORRENO_V_107/", Loc = "C:\SOLDANEX\NORRENO_V_106\"
@@ -152,7 +152,7 @@ Public Class ActualizadorTests
         End Try
     End Sub
 
-    ' Job 19 through the window's own start (Load, then BackgroundWorker1): every text of the update is set on the
+    ' Without internet, through the window's own start (Load, then BackgroundWorker1): every text of the update is set on the
     ' window's thread.
     <Fact>
     Sub Inicio_ActualizaEnElHiloDeLaVentana()
@@ -175,7 +175,7 @@ Public Class ActualizadorTests
         Assert.Equal(0, Ajenos)
     End Sub
 
-    ' Job 20 through Actualizar, with the public site answering: when the download fails, the window shows the
+    ' With internet, through Actualizar, with the public site answering: when the download fails, the window shows the
     ' error and no shortcut is made. Here the Linux path check refuses "C:\SOLDANEX\NORRENO_V_107\" (see README).
     <Fact>
     Sub ConInternet_DescargaFallida_MuestraElErrorYNoCreaAcceso()
@@ -221,8 +221,8 @@ Public Class ActualizadorTests
         End Class
     End Class
 
-    ' The rules both jobs rest on: the version is the number in the folder name, and the local folder is
-    ' found by its name (the slip once cut it with Mid(foundDir, 8, ...)).
+    ' The rules both starts rest on: the version is the number in the folder name, and the local folder is
+    ' found by its name, not cut out of the path.
     <Fact>
     Sub Version_EsElNumeroDelNombreDeCarpeta()
         Assert.Equal(107, F.ExtraerNumerosCadena("NORRENO_V_107"))

@@ -1,7 +1,7 @@
 using License;
 using Xunit;
 
-// Jobs 21-24 stop today at the DLL's expiry check; before it stand the argument and password checks.
+// Each public call stops today at the DLL's expiry check; before it stand the argument and password checks.
 public class LicenseTests
 {
     const string Expired = "la versión del dll no se encuentra disponible", BadPass = "El dll no se encutra disponible";

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports NORRENO
 
 ''' <summary>
-''' Jobs on the SQL Server replacement: first connection, version update, reset, mail settings, the
+''' What runs on the SQL Server replacement: first connection, version update, reset, mail settings, the
 ''' service screen and the window itself.
 ''' </summary>
 <Collection("NORRENO")>

@@ -27,7 +27,7 @@ Public MustInherit Class Escenario
     End Sub
 
     ''' <summary>
-    ''' The first connection of job 2, through Form2 with the given password, answering any message.
+    ''' The first connection, through Form2 with the given password, answering any message.
     ''' </summary>
     Protected Shared Function PrimeraConexion(Clave As String) As Dialogos
         Dim D As New Dialogos()

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports NORRENO
 
 ''' <summary>
-''' Jobs that need no server: the start behind the expiry check, the licence code (Form7) and the
+''' What needs no server: the start behind the expiry check, the licence code (Form7) and the
 ''' rules of the encrypted connection file.
 ''' </summary>
 <Collection("NORRENO")>

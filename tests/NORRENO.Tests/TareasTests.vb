@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports NORRENO
 
 ''' <summary>
-''' Jobs 4 to 8: a configuration saved in Form5, tasks created from it, run by hand, deleted, and the
+''' A configuration saved in Form5, tasks created from it, run by hand, deleted, and the
 ''' task grid refresh.
 ''' </summary>
 <Collection("NORRENO")>
@@ -15,7 +15,7 @@ Public Class TareasTests
     Private ReadOnly CarpetaFTP As String = "respaldos"
 
     ''' <summary>
-    ''' Job 4: a new configuration of database VENTAS, saved through Form5 as the user fills it.
+    ''' A new configuration of database VENTAS, saved through Form5 as the user fills it.
     ''' </summary>
     Private Sub GuardarConfiguracion(Optional BaseDatos As String = "VENTAS")
         Consultar("IF NOT EXISTS (SELECT * FROM sysdatabases WHERE (name = 'VENTAS')) CREATE DATABASE VENTAS; SELECT 1")
@@ -53,7 +53,7 @@ Public Class TareasTests
     End Sub
 
     ''' <summary>
-    ''' Job 5 as Form1.Button7 does it, on the grid Form1 loads.
+    ''' Tasks created as Form1.Button7 does it, on the grid Form1 loads.
     ''' </summary>
     Private Function CrearTareas() As Form1
         Dim Ventana As New Form1()

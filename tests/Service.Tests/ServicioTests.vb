@@ -1,7 +1,7 @@
 Imports System.Threading
 Imports ServiceNORRENO
 
-''' <summary>Jobs 14 to 17: Service1's members as OnStart joins them to its timers.</summary>
+''' <summary>Service1's members as OnStart joins them to its timers.</summary>
 Public Class ServicioTests
     Inherits Base
 
@@ -35,7 +35,7 @@ Public Class ServicioTests
     End Function
 
     <Fact>
-    Public Sub Job14_cada_15_s_carga_conexion_configuraciones_bases_tareas_y_correo()
+    Public Sub Cada_15_s_carga_conexion_configuraciones_bases_tareas_y_correo()
         Using D As New Dialogos()
             BAS_CONFIG.GuardarConfig(Configuracion("C1"))
             BasesDatos.GuardarBD("C1", Bds("Fuente"))
@@ -54,7 +54,7 @@ Public Class ServicioTests
     End Sub
 
     <Fact>
-    Public Sub Job15_EsTiempo_encola_cuando_la_cuenta_llega_a_CadaMin_por_60()
+    Public Sub EsTiempo_encola_cuando_la_cuenta_llega_a_CadaMin_por_60()
         Using D As New Dialogos()
             BAS_CONFIG.GuardarConfig(Configuracion("C1", Sub(R)
                                                               R("EsTiempo") = "1"
@@ -74,7 +74,7 @@ Public Class ServicioTests
     End Sub
 
     <Fact>
-    Public Sub Job15_EsDiario_encola_solo_el_dia_y_el_segundo_configurados()
+    Public Sub EsDiario_encola_solo_el_dia_y_el_segundo_configurados()
         Dim Dias = {"EsDomingo", "EsLunes", "EsMartes", "EsMiercoles", "EsJueves", "EsViernes", "EsSabado"}
         Dim Hora = Now.AddSeconds(5)
         Dim Guardar = Sub(Cod As String, Dia As Integer, Segundos As Integer)
@@ -111,7 +111,7 @@ Public Class ServicioTests
     End Sub
 
     <Fact>
-    Public Sub Job16_cada_minuto_ejecuta_las_tareas_pendientes_de_esta_estacion()
+    Public Sub Cada_minuto_ejecuta_las_tareas_pendientes_de_esta_estacion()
         Dim Ftp = Path.Combine(CarpetaRaizFTP, Path.GetFileName(Carpeta))
         Directory.CreateDirectory(Ftp)
         Directory.CreateDirectory(Carpeta & "/r2")
@@ -162,7 +162,7 @@ Public Class ServicioTests
     End Sub
 
     <Fact>
-    Public Sub Job16_un_respaldo_fallido_queda_en_4_con_su_error()
+    Public Sub Un_respaldo_fallido_queda_en_4_con_su_error()
         Using D As New Dialogos()
             Fuente()
             BAS_TAREAS.InsertarTarea(Tarea("NoExiste"))
@@ -175,7 +175,7 @@ Public Class ServicioTests
     End Sub
 
     <Fact>
-    Public Sub Job16_solo_zip_conserva_el_bak_si_no_se_pudo_comprimir()
+    Public Sub Solo_zip_conserva_el_bak_si_no_se_pudo_comprimir()
         Directory.CreateDirectory(Carpeta & "/r1\Fuente_1.zip") ' a folder where the zip goes: it cannot be written
         File.WriteAllText(Carpeta & "/r1\Fuente_1.bak", "respaldo")
         Dim S As New Service1
@@ -184,7 +184,7 @@ Public Class ServicioTests
     End Sub
 
     <Fact>
-    Public Sub Job16_el_log_va_por_correo_segun_TipoEmail()
+    Public Sub El_log_va_por_correo_segun_TipoEmail()
         Dim Correr = Sub(Ruta1 As String)
                          Sql("USE NORRENO DELETE FROM BASTAREAS")
                          BAS_TAREAS.InsertarTarea(Tarea("Fuente", Sub(R) R("Ruta1") = Ruta1))
@@ -210,11 +210,11 @@ Public Class ServicioTests
     End Sub
 
     ''' <summary>
-    ''' Jobs 14 to 17 under mono-service: paused with SIGUSR1 the queued task stays pending past the next
+    ''' The service under mono-service: paused with SIGUSR1 the queued task stays pending past the next
     ''' minute, continued with SIGUSR2 it runs, and SIGTERM stops the service.
     ''' </summary>
     <Fact>
-    Public Sub Job14a17_mono_service_pausa_continua_y_ejecuta_una_tarea_encolada()
+    Public Sub Mono_service_pausa_continua_y_ejecuta_una_tarea_encolada()
         Using D As New Dialogos()
             Fuente()
             BAS_TAREAS.InsertarTarea(Tarea("Fuente"))
