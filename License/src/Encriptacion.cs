@@ -11,16 +11,16 @@ namespace License
         {
             try
             {
-                byte[] keyArray = Encoding.ASCII.GetBytes(env.llaveEncriptación);
-                byte[] Original = Convert.FromBase64String(env.EncryptionKey);
+                byte[] iv = Encoding.ASCII.GetBytes(env.llaveEncriptación);
+                byte[] key = Convert.FromBase64String(env.EncryptionKey);
 
                 byte[] Array = Convert.FromBase64String(Texto);
 
-                TripleDESCryptoServiceProvider tripetripleDESCryptoServiceProviderdes = new TripleDESCryptoServiceProvider();
-                tripetripleDESCryptoServiceProviderdes.Key = Original;
-                tripetripleDESCryptoServiceProviderdes.IV = keyArray;
+                TripleDESCryptoServiceProvider tripleDes = new TripleDESCryptoServiceProvider();
+                tripleDes.Key = key;
+                tripleDes.IV = iv;
 
-                ICryptoTransform cTransform = tripetripleDESCryptoServiceProviderdes.CreateDecryptor();
+                ICryptoTransform cTransform = tripleDes.CreateDecryptor();
                 byte[] resultArray = cTransform.TransformFinalBlock(Array, 0, Array.Length);
                 return UTF8Encoding.UTF8.GetString(resultArray);
             }
